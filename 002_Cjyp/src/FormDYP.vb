@@ -7,7 +7,7 @@ Imports System.Runtime.InteropServices
 Imports System.Data.OleDb
 Imports Microsoft.Win32
 Public Class FormDYP
-    Public caiji As New caiji.anuo
+    Public caiji As New YupooCrawler.AlbumCollector
     ''' <summary>
     ''' This is read from the remote config when the form is constructed. "true" enables the form,
     ''' "false" and "error" show fixed messages, and any other text is shown as it is. Button1 does
@@ -430,7 +430,7 @@ Public Class FormDYP
         TextBox1.Text = lb.Tag.ToString
         ' TextBox1 and sqlhometitle must be set before GetAlbumquick runs. With geturlstate False
         ' it uses the supplier name as the folder title instead of parsing the page title.
-        sqlhometitle = caiji.eck(lb.Text)
+        sqlhometitle = caiji.SanitizeFileName(lb.Text)
         geturlstate = False
         Call GetAlbumquick()
         Panel1.Focus()
@@ -1168,7 +1168,7 @@ Public Class FormDYP
                                     Dim strmyurl As String = caiji.getaurl(spurl)
                                     Dim i9 As New PictureBox '图片
                                     i9.Visible = True
-                                    i9.ImageLocation = caiji.getsmallimg(caiji.getimgbiaoji(spurl))
+                                    i9.ImageLocation = caiji.getsmallimg(caiji.GetImgTags(spurl))
                                     i9.Tag = strmyurl
                                     i9.Location = New Point(5, 80 * i + 5)
                                     i9.Size = New System.Drawing.Size(75, 75)
@@ -1281,7 +1281,7 @@ Public Class FormDYP
                                     Dim strmyurl As String = caiji.getaurl(spurl)
                                     Dim i9 As New PictureBox '图片
                                     i9.Visible = True
-                                    i9.ImageLocation = caiji.getsmallimg(caiji.getimgbiaoji(spurl))
+                                    i9.ImageLocation = caiji.getsmallimg(caiji.GetImgTags(spurl))
                                     i9.Tag = strmyurl
                                     i9.Location = New Point(5, 80 * i + 5)
                                     i9.Size = New System.Drawing.Size(75, 75)
