@@ -68,7 +68,7 @@ Public Class AlbumCollector
                 setst = rek.Value
             Next
             assreg = Nothing
-            setst.Replace("@", "")
+            setst = Replace(setst, "@", "")
         Else
             setst = ""
         End If
@@ -723,7 +723,7 @@ Public Class AlbumCollector
             ' An empty element has no text node, so GetreadonlyXMl returns Nothing for it.
             writer.WriteElementString("TextStr", "")
             writer.WriteElementString("ImgMark", "true") '图片水印
-            writer.WriteElementString("ImgPath", "data\shuiyin.png")
+            writer.WriteElementString("ImgPath", "data/shuiyin.png")
             writer.WriteElementString("TYwidthOpen", "false") '同样宽度开 
             writer.WriteElementString("TYwidth", "0") '水印宽度
             writer.WriteElementString("SaveQuality", "80")
@@ -731,10 +731,10 @@ Public Class AlbumCollector
 
             writer.WriteStartElement("BorderWaterMark")
             writer.WriteElementString("BorderOpen", "false")
-            writer.WriteElementString("BorderImgPath", "data\background.jpg")
+            writer.WriteElementString("BorderImgPath", "data/background.jpg")
             writer.WriteElementString("py_x", "25")
             writer.WriteElementString("py_y", "151")
-            writer.WriteElementString("FatherBmp", "data\default.jpg")
+            writer.WriteElementString("FatherBmp", "data/default.jpg")
             writer.WriteElementString("boolcut", "true")
             writer.WriteElementString("limtWidth", "700")
             writer.WriteElementString("limtHeight", "467")
@@ -1125,7 +1125,7 @@ As Bitmap
                 ' gives width 300.
                 width = (1 - ((FatherBmp.Height - limtHeight) / FatherBmp.Height)) * FatherBmp.Width
                 g.DrawImage(FatherBmp, New Rectangle((BGBmp.Width - width) / 2, py_y, width, limtHeight), _
-                    0, 0, width, limtHeight, GraphicsUnit.Pixel)
+                    0, 0, FatherBmp.Width, FatherBmp.Height, GraphicsUnit.Pixel)
             Else
                 ' A photo wider than limtWidth is stretched into limtWidth x limtHeight at (py_x,
                 ' py_y), so its aspect ratio is not kept.

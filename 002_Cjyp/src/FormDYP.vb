@@ -444,12 +444,12 @@ Public Class FormDYP
         FolderBrowserDialog1.ShowDialog()
         If Not String.IsNullOrEmpty(FolderBrowserDialog1.SelectedPath) Then
             ' A length of 3 is a drive root such as "C:\", which already ends in a backslash.
-            ' Every other folder gets one added, because file and folder names are later appended
+            ' Every other folder gets a "/" added, because file and folder names are later appended
             ' to downpath directly.
             If FolderBrowserDialog1.SelectedPath.Length = 3 Then
                 downpath = FolderBrowserDialog1.SelectedPath
             Else
-                downpath = FolderBrowserDialog1.SelectedPath & "\"
+                downpath = FolderBrowserDialog1.SelectedPath & "/"
             End If
             caiji.editone(pathstr, "Config", "savepath", downpath)
             savepath.Text = "[打开] " & downpath
@@ -459,7 +459,7 @@ Public Class FormDYP
     ''' <summary>
     ''' These paths are fixed from the working directory when the form is constructed.
     ''' </summary>
-    Dim defaultpath As String = System.IO.Directory.GetCurrentDirectory & "\downalbum\"
+    Dim defaultpath As String = System.IO.Directory.GetCurrentDirectory & "/downalbum/"
     Dim mdbpath As String = System.IO.Directory.GetCurrentDirectory & "\data\bbsgood_speed.mdb" '根目录下的mdb
     Public pathstr As String = System.IO.Directory.GetCurrentDirectory & "\config.xml"
     Dim downpath As String = defaultpath
@@ -675,11 +675,11 @@ Public Class FormDYP
                 pic_title = pic_title.Replace(",", "").Replace("，", "")
                 Dim pic_dir As String = ToFolderName(pic_title)
                 xhmoney = "" : xhimg = "" : xhquxtitle = ""
-                ' The folder layout is downpath\[supplier]\[album], and either level can be
-                ' switched off. downpath ends with a backslash, so names are appended to it
+                ' The folder layout is downpath/[supplier]/[album], and either level can be
+                ' switched off. downpath ends with a separator, so names are appended to it
                 ' directly.
                 If creatfile = "true" Then '建文件夹
-                    xhok = xhok & ToFolderName(hometitle) & "\" '文件夹路径
+                    xhok = xhok & ToFolderName(hometitle) & "/" '文件夹路径
                     If creatalbumfile = "true" Then '建相册名文件夹
                         xhok = xhok & pic_dir
                     End If
@@ -780,7 +780,7 @@ Public Class FormDYP
 
                     ' The file name is the folder, then the generated name, then the extension
                     ' taken from the source URL.
-                    path = xhok & "\" & imgsum & "." & caiji.getfilename(ket.Value, 1)
+                    path = xhok & "/" & imgsum & "." & caiji.getfilename(ket.Value, 1)
                     lockitem = cmd_item
 
                     Select Case lockitem

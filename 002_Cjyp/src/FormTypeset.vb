@@ -1,7 +1,7 @@
 Public Class FormTypeset
-    Private DefaultBg As String = "data\background.jpg"
-    Private DefauleLogo As String = "data\shuiyin.png"
-    Private DefaultProPic As String = "data\default.jpg"
+    Private DefaultBg As String = "data/background.jpg"
+    Private DefauleLogo As String = "data/shuiyin.png"
+    Private DefaultProPic As String = "data/default.jpg"
 
     Private Sub FormTypeset_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         initTypeset()

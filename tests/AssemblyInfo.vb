@@ -1,0 +1,2 @@
+' Later WinForms tests share one UI thread and one display, so tests never run in parallel.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
