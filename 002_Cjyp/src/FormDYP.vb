@@ -912,7 +912,8 @@ Public Class FormDYP
         Dim img As Image = Nothing : Dim img_cut As Image = Nothing
         Dim request As HttpWebRequest = HttpWebRequest.Create(URL)
         Dim response As HttpWebResponse = request.GetResponse()
-        img = Image.FromStream(response.GetResponseStream())
+        img = New Bitmap(Image.FromStream(response.GetResponseStream()))
+        response.Close()
         img_cut = caiji.CYPPWatermark(img, cutbool, limtwidthx, IsImgOpen, shuiyin_img, Nothing, IsTextOpen, TextStr, Nothing, 96, colorIn, fontIn)
         Return img_cut
     End Function
@@ -922,7 +923,8 @@ Public Class FormDYP
         Dim img As Image = Nothing : Dim img_cut As Image = Nothing
         Dim request As HttpWebRequest = HttpWebRequest.Create(URL)
         Dim response As HttpWebResponse = request.GetResponse()
-        img = Image.FromStream(response.GetResponseStream())
+        img = New Bitmap(Image.FromStream(response.GetResponseStream()))
+        response.Close()
         img_cut = caiji.BorderWatermark(bg_img, py_x, py_y, img, cutbool1, limtWidth, limtHeight, IsImgOpen1, shuiyin_img, pic_x, pic_y, pic_Lwidth, pic_Lheight, IsTextOpen1, textstr, text_x, text_y, Transparentvalue, colorIn, fontIn)
         Return img_cut
     End Function
