@@ -33,22 +33,19 @@ Namespace Global.System.Data.OleDb
         Friend Shared Function ToNpgsql(oleDb As String) As String
             Dim given As New DbConnectionStringBuilder()
             given.ConnectionString = oleDb
-            Dim source() As String = Value(given, "data source", "server").Split(","c)
+            Dim source() As String = Value(given, "data source").Split(","c)
             Dim pg As New NpgsqlConnectionStringBuilder()
             pg.Host = source(0).Trim()
             pg.Port = If(source.Length > 1, CInt(source(1).Trim()), 1433)
-            pg.Username = Value(given, "user id", "uid")
-            pg.Password = Value(given, "pwd", "password")
-            pg.Database = Value(given, "initial catalog", "database")
+            pg.Username = Value(given, "user id")
+            pg.Password = Value(given, "pwd")
+            pg.Database = Value(given, "initial catalog")
             Return pg.ConnectionString
         End Function
 
-        Private Shared Function Value(given As DbConnectionStringBuilder, ParamArray keys() As String) As String
+        Private Shared Function Value(given As DbConnectionStringBuilder, key As String) As String
             Dim found As Object = Nothing
-            For Each key As String In keys
-                If given.TryGetValue(key, found) Then Return CStr(found)
-            Next
-            Return ""
+            Return If(given.TryGetValue(key, found), CStr(found), "")
         End Function
     End Class
 

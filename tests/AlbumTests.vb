@@ -6,7 +6,6 @@ Imports System.Text.RegularExpressions
 ''' the library's fetching calls over the same site.
 ''' </summary>
 Public Class AlbumTests
-    Private Const Db As String = "Host=127.0.0.1;Port=1433;Username=<user>;Password=<password>;Database=<database>"
     Private Const Home As String = "http://www.yupoo.com"
     Private Shared ReadOnly Site As String = Environment.GetEnvironmentVariable("ALBUM_DIR")
 

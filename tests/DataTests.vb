@@ -3,7 +3,6 @@
 ''' behind the licence check.
 ''' </summary>
 Public Class DataTests
-    Private Const Db As String = "Host=127.0.0.1;Port=1433;Username=<user>;Password=<password>;Database=<database>"
 
     Private Shared Function Sql(ByVal text As String) As DataTable
         Dim table As New DataTable

@@ -8,6 +8,8 @@ Imports System.Threading
 Module Ui
     Private ReadOnly work As New BlockingCollection(Of Action)
     Private ReadOnly windowThread As Thread = StartThread()
+    ''' <summary>The SQL server stand-in, as the program's connection string names it.</summary>
+    Public Const Db As String = "Host=127.0.0.1;Port=1433;Username=<user>;Password=<password>;Database=<database>"
     Private Const Hidden As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
 
     Private Function StartThread() As Thread
