@@ -1,7 +1,8 @@
 #!/usr/bin/env bash
 # Runs a command with the stand-ins: the SQL server (sqlserver.sh), the album site and config server
-# (webstub, used as the HTTP proxy) and IEXPLORE.EXE on PATH; under Xvfb when there is no display.
-#   bash stubs/run.sh COMMAND...     e.g. bash stubs/run.sh dotnet test tests/Tests.vbproj
+# (webstub, used as the HTTP proxy), IEXPLORE.EXE on PATH and the UI font (fonts.conf); under Xvfb when
+# there is no display. Build (and so restore) before: NuGet would use the proxy too.
+#   bash stubs/run.sh COMMAND...     e.g. bash stubs/run.sh dotnet test --no-build tests/Tests.vbproj
 # ALBUM_DIR (made when unset) holds the site's albums as USER/ALBUM/images; IE_LOG gets IE's addresses.
 set -euo pipefail
 here=$(cd "$(dirname "$0")" && pwd)
@@ -13,6 +14,6 @@ mono "$here/webstub/bin/Debug/net48/WebStub.exe" --port "$port" --albums "$ALBUM
 webstub=$!
 trap 'kill $webstub' EXIT
 until (echo >/dev/tcp/127.0.0.1/$port) 2>/dev/null; do sleep 0.2; done
-export http_proxy=http://127.0.0.1:$port PATH=$here:$PATH MONO_IOMAP=all
+export http_proxy=http://127.0.0.1:$port PATH=$here:$PATH MONO_IOMAP=all FONTCONFIG_FILE=$here/fonts.conf
 if [ -z "${DISPLAY:-}" ]; then set -- xvfb-run -a "$@"; fi
 "$@"
