@@ -39,8 +39,16 @@ Public Class DataTests
                 form.Show()
                 Dim cats As List(Of LinkLabel) = form.Controls.OfType(Of LinkLabel)().Where(Function(l) l.Top = 66).OrderBy(Function(l) l.Left).ToList()
                 Assert.Equal({"全部", "类11", "类10", "类9", "类8", "类7", "类6", "类5", "类4", "类3", "类2"}, cats.Select(Function(l) l.Text))
+                ' Laid out as designed (6x12 font), inside the window, and the links' names fit their height.
+                Assert.Equal(New SizeF(6, 12), form.CurrentAutoScaleDimensions)
+                For Each c As Control In form.Controls
+                    If c.Visible Then Assert.True(form.ClientRectangle.Contains(c.Bounds), c.Name)
+                Next
+                Dim fits As Predicate(Of LinkLabel) = Function(l) TextRenderer.MeasureText(l.Text, l.Font).Height <= l.Height
+                Assert.True(cats.TrueForAll(fits))
                 CallPrivate(form, "catclick", cats.First(Function(l) l.Text = "类3"), EventArgs.Empty)
                 Assert.Equal({"店A", "店B"}, Links(form.Panel1).Select(Function(l) l.Text))
+                Assert.True(Links(form.Panel1).TrueForAll(fits))
                 Assert.Equal({Color.Green, Color.Black}, Links(form.Panel1).Select(Function(l) l.LinkColor))
                 CallPrivate(form, "catclick", cats.First(Function(l) l.Text = "类2"), EventArgs.Empty)
                 Assert.Equal({"店A"}, Links(form.Panel1).Select(Function(l) l.Text))
