@@ -32,6 +32,7 @@ Public Class AlbumCollectorTests
         For Each host In {"http://www.yupoo.com", "http://v.yupoo.com"}
             Dim page = AlbumPage(host, If(host = "http://v.yupoo.com", "b", "strong"))
             Assert.Equal("Shop_A", c.GetHomeTitle(page, host))
+            Assert.Equal("Shop_A", c.GetHomeTitle("<title>Shop:A</title>", host))
             Dim content As String = c.getcontent(page)
             Assert.StartsWith("<!-- CONTENT -->", content)
             Assert.EndsWith("<!-- END CONTENT -->", content)
@@ -59,6 +60,8 @@ Public Class AlbumCollectorTests
         c.GetTitle(at, list, c.GetAlbumNum(list) - 1)
         Assert.Equal({"Shoes A", "BagsB", "Hats C"}, at.qtitlestr)
         Assert.Equal(0, CInt(c.GetAlbumNum("<p>no albums</p>")))
+        c.GetTitle(at, "<p>no albums</p>", -1)
+        Assert.Empty(at.qtitlestr)
     End Sub
 
     <Fact>

@@ -44,10 +44,11 @@ Public Class AlbumCollector
                 Dim Myr As New System.Uri(url)
                 Dim wq As System.Net.HttpWebRequest = Net.WebRequest.Create(Myr)
                 wq.Method = "GET"
-                Dim qw As Net.HttpWebResponse = wq.GetResponse
-                wq.KeepAlive = False
-                Dim er As StreamReader = New StreamReader(qw.GetResponseStream, System.Text.Encoding.UTF8)
-                Return er.ReadToEnd
+                Using qw As Net.HttpWebResponse = wq.GetResponse
+                    wq.KeepAlive = False
+                    Dim er As StreamReader = New StreamReader(qw.GetResponseStream, System.Text.Encoding.UTF8)
+                    Return er.ReadToEnd
+                End Using
             Else
                 Return ""
             End If
@@ -193,11 +194,13 @@ Public Class AlbumCollector
     Public Sub GetTitle(ByVal objform As Object, ByVal Str As String, ByVal uparr As Integer)
         Dim str3(uparr) As String
         Dim i As Integer
-        Dim setst As String = Removea(Removeh4(geth4(Str)))
-        Dim arr() As String = setst.Split("@")
-        For i = 0 To arr.GetUpperBound(i)
-            str3(i) = arr(i)
-        Next
+        Dim setst As String = geth4(Str)
+        If setst <> "" Then
+            Dim arr() As String = Removea(Removeh4(setst)).Split("@")
+            For i = 0 To arr.GetUpperBound(i)
+                str3(i) = arr(i)
+            Next
+        End If
         objform.qtitlestr = str3
     End Sub
 
@@ -673,7 +676,8 @@ Public Class AlbumCollector
         assreg = Nothing
         hometitle = Replace(hometitle, "<title>", "")
         hometitle = Replace(hometitle, "</title>", "")
-        Dim regcont As Integer
+        ' A title with neither marker is kept whole.
+        Dim regcont As Integer = Len(hometitle) + 1
         If InStr(hometitle, "的相册") > 0 Then
             regcont = InStr(hometitle, "的相册")
         Else
@@ -901,8 +905,8 @@ Public Class AlbumCollector
         Dim str As String = Nothing
         Dim ramstr As String = Nothing
         ' Spaces become "(.*?)", so the words must appear in order with anything between; other
-        ' characters in the key act as regex syntax.
-        keystr = Trim(searchkey)
+        ' characters in the key are matched as they are.
+        keystr = Regex.Escape(Trim(searchkey)).Replace("\ ", " ")
         If keystr <> "" And constr <> "" Then
             If InStr(keystr, " ") > 0 Then
                 keystr = keystr.Replace(" ", "(.*?)")
@@ -1007,6 +1011,7 @@ As Bitmap
                     If booltextmark = True Then
                         g.DrawString(textmark, fontText, aa, t_x, t_y)
                     End If
+                    g.Dispose()
                     ResultBmp = bm
                 Else
                     If height <> tmpBmp.Height Then
@@ -1016,6 +1021,7 @@ As Bitmap
                         g.CompositingQuality = CompositingQuality.HighQuality
                         g.InterpolationMode = InterpolationMode.HighQualityBicubic
                         g.DrawImage(tmpBmp, New Rectangle(0, 0, width, height))
+                        g.Dispose()
                         ResultBmp = bm
                     Else
                         ResultBmp = tmpBmp
@@ -1040,8 +1046,10 @@ As Bitmap
                 If booltextmark = True Then
                     g.DrawString(textmark, fontText, aa, t_x, t_y)
                 End If
+                g.Dispose()
                 ResultBmp = tmpBmp
             End If
+            aa.Dispose()
             Return ResultBmp
         Else
             Return FatherBmp
@@ -1140,6 +1148,8 @@ As Bitmap
         If booltextmark = True Then
             g.DrawString(texts, fontText, aa, t_x, t_y)
         End If
+        g.Dispose()
+        aa.Dispose()
         Return BGBmp
     End Function
 
@@ -1152,6 +1162,7 @@ As Bitmap
     Public Function getsear(ByVal Str As String, ByVal getkey As String)
         Dim setst As String = Nothing
         Dim assreg As Regex
+        getkey = Regex.Escape(getkey).Replace("\ ", " ")
         If InStr(getkey, " ") > 0 Then
             getkey = Replace(getkey, " ", "(.*?)")
         End If
