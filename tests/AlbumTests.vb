@@ -201,6 +201,9 @@ Public Class AlbumTests
         Dim bytes() As Byte = File.ReadAllBytes(Down(user, "a.txt"))
         Assert.Equal({&HFF, &HFE}, bytes.Take(2).Select(Function(x) CInt(x)))
         Assert.Equal("a,a" & vbCrLf & String.Join(",", prefixes) & vbCrLf & "2,3", Encoding.Unicode.GetString(bytes, 2, bytes.Length - 2))
+        ' Each album's file holds its own title, prefix and count, the second album's as the first's.
+        Assert.Empty(Download(form))
+        Assert.Matches("^b\r\n\d{9,}_\r\n2$", File.ReadAllText(Down(user, "b.txt")))
     End Sub
 
     ' Pixels of b inside r that differ from expect(x, y) by more than 40 in some channel.

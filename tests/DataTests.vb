@@ -114,8 +114,15 @@ Public Class DataTests
                                                   form.TextBox1.Text = "没有的店"
                                                   form.GetShop()
                                               End Sub))
+        ' In shop search mode too, the name typed is the one searched and logged.
+        Run(Sub()
+                form.RadioButton1.Checked = True
+                form.TextBox1.Text = "店B"
+                form.GetShop()
+                Assert.Equal({"店B", "http://shopb.yupoo.com/"}, Links(form.Panel1).Select(Function(l) l.Text))
+            End Sub)
         Dim rows As DataTable = Sql("select searchname, yesorno from search order by id")
-        Assert.Equal({"店|1", "没有的店|0"}, rows.Rows.Cast(Of DataRow)().Select(Function(r) r(0) & "|" & r(1)))
+        Assert.Equal({"店|1", "没有的店|0", "店B|1"}, rows.Rows.Cast(Of DataRow)().Select(Function(r) r(0) & "|" & r(1)))
     End Sub
 
     <Fact>
@@ -139,10 +146,18 @@ Public Class DataTests
                                                    form.GetProduct()
                                                End Sub))
         Run(Sub()
+                form.RadioButton2.Checked = True
                 form.TextBox1.Text = "登月 粉红"
                 form.GetQuickProduct()
                 found()
             End Sub)
+        ' A bracket in the words is a character to find, not a pattern.
+        texts = Run(Sub()
+                        form.TextBox1.Text = "粉红("
+                        form.GetQuickProduct()
+                    End Sub)
+        Assert.Single(texts)
+        Assert.EndsWith("商品匹配：0件", texts(0))
         ' The rows were read on the first call; a supplier removed since is still searched.
         Sql("delete from link")
         Run(Sub()
@@ -150,6 +165,16 @@ Public Class DataTests
                 form.GetQuickProduct()
                 found()
             End Sub)
+        ' A supplier with no QQ fails the search; the connection is closed again for the next one.
+        Sql("insert into link (sitename, linkqq, youpai, shoulu_text, delyn, isverify, show) values ('店D', null, 1, '<a href=""/p/4/""><img alt=""登月 黑"" /></a>', 1, 1, 1)")
+        Assert.Equal({"错误：请反馈错误信息"}, Run(Sub()
+                                                form.TextBox1.Text = "登月 黑"
+                                                form.GetProduct()
+                                            End Sub))
+        Assert.Equal({"对不起，没有您要查询的内容"}, Run(Sub()
+                                                   form.TextBox1.Text = "没有"
+                                                   form.GetProduct()
+                                               End Sub))
     End Sub
 
     <Fact>

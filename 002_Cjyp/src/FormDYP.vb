@@ -607,7 +607,7 @@ Public Class FormDYP
                 Dim textdw() As String = TextColor.Split("|")
                 markcolor = Color.FromArgb(255, CInt(textdw(0)), CInt(textdw(1)), CInt(textdw(2)))
                 Dim fontarr() As String = TextFont.Split("|")
-                textstyle = New Font(fontarr(0), CInt(fontarr(1)), seForm.getRmStyle(fontarr(2)))
+                textstyle = New Font(fontarr(0), CSng(fontarr(1)), seForm.getRmStyle(fontarr(2)))
                 img = Image.FromFile(ImgPath)
                 Dim bp() As ImageCodecInfo = ImageCodecInfo.GetImageEncoders()
                 ep = New EncoderParameters
@@ -644,8 +644,8 @@ Public Class FormDYP
                 End If
             End If
             Dim xhmoney As String = "" : Dim xhimg As String = "" : Dim xhquxtitle As String = ""
-            ' TextBox2 sets how images are split into name groups. A single number N starts a new
-            ' name prefix after every N images. A comma list such as "3,5,2" gives the size of
+            ' TextBox2 sets how images are split into name groups. A single number N above 0 starts
+            ' a new name prefix after every N images. A comma list such as "3,5,2" gives the size of
             ' each group in order. Anything else, or an empty box, keeps one prefix per album.
             Dim intext As String = TextBox2.Text
             Dim cmd_num, cmd_text As Boolean
@@ -661,7 +661,7 @@ Public Class FormDYP
                             cmd_text = True
                         End If
                     Else
-                        If IsNumeric(intext) Then
+                        If IsNumeric(intext) AndAlso CInt(intext) > 0 Then
                             imgnums = CInt(intext) : cmd_num = True
                         End If
                     End If
@@ -722,12 +722,6 @@ Public Class FormDYP
                     suffix = caiji.creatnewname(2, "")
                     xhimg = suffix & "_"
                     xhmoney = pic_title
-                    If cmd_num = False And cmd_text = False Then
-                        If Not j = 0 Then
-                            xhimg = xhimg & "," & suffix & "_"
-                            xhmoney = xhmoney & "," & pic_title
-                        End If
-                    End If
                 End If
 
 
@@ -826,11 +820,7 @@ Public Class FormDYP
                             xhimg = caiji.CutLastArr(xhimg)
                             xhmoney = caiji.CutLastArr(xhmoney)
                         Else
-                            If j = 0 Then
-                                xhquxtitle = imgnum.ToString
-                            Else
-                                xhquxtitle = xhquxtitle & "," & imgnum.ToString
-                            End If
+                            xhquxtitle = imgnum.ToString
                         End If
                     End If
                 End If
@@ -939,25 +929,28 @@ Public Class FormDYP
         Dim TotalByteSize As Long = Resp.ContentLength
         Dim ByteSize As Integer
         ' The bar is rescaled to this file's byte length, so in plain mode it shows progress per
-        ' file, not per album.
-        Prog.Maximum = TotalByteSize
+        ' file, not per album. A length the server does not send (-1) leaves the bar at 0.
+        Prog.Maximum = Math.Max(TotalByteSize, 0)
         iStream = Resp.GetResponseStream
         Dim fs As New System.IO.FileStream(Filename, System.IO.FileMode.Create)
         Dim DownByte As Long = 0
         ' VB array bounds are inclusive, so this buffer holds 1025 bytes.
         Dim by As Byte() = New Byte(1024) {}
-        ByteSize = iStream.Read(by, 0, by.Length)
-        Do While ByteSize > 0
-            DownByte = ByteSize + DownByte
-            ' DoEvents keeps the window painting during the synchronous download. Button2 stays
-            ' hidden for the whole run, so it cannot be started again meanwhile.
-            System.Windows.Forms.Application.DoEvents()
-            fs.Write(by, 0, ByteSize)
-            Prog.Value = DownByte
+        Try
             ByteSize = iStream.Read(by, 0, by.Length)
-        Loop
-        fs.Close()
-        iStream.Close()
+            Do While ByteSize > 0
+                DownByte = ByteSize + DownByte
+                ' DoEvents keeps the window painting during the synchronous download. Button2 stays
+                ' hidden for the whole run, so it cannot be started again meanwhile.
+                System.Windows.Forms.Application.DoEvents()
+                fs.Write(by, 0, ByteSize)
+                Prog.Value = Math.Min(DownByte, Prog.Maximum)
+                ByteSize = iStream.Read(by, 0, by.Length)
+            Loop
+        Finally
+            fs.Close()
+            iStream.Close()
+        End Try
     End Sub
     Dim lsarr() As System.Windows.Forms.CheckBox
     Private Sub CheckBox1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBox1.CheckedChanged
@@ -999,13 +992,13 @@ Public Class FormDYP
         WebBrowser2.Refresh()
     End Sub
     ''' <summary>
-    ''' Pop-up windows are cancelled, and the href of the clicked element is opened in the embedded
-    ''' browser instead.
+    ''' Pop-up windows are cancelled, and the href of the clicked element, when it has one, is opened
+    ''' in the embedded browser instead.
     ''' </summary>
     Private Sub WebBrowser2_NewWindow(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles WebBrowser2.NewWindow
         e.Cancel = True
         Dim strCurrentPage As String = CType(sender, WebBrowser).Document.ActiveElement.GetAttribute("href")
-        WebBrowser2.Url = New System.Uri(strCurrentPage)
+        If strCurrentPage <> "" Then WebBrowser2.Url = New System.Uri(strCurrentPage)
     End Sub
     Private Sub webBrowser2_Navigated(ByVal sender As Object, ByVal e As System.Windows.Forms.WebBrowserNavigatedEventArgs) Handles WebBrowser2.Navigated
         Dim newurl As String = Nothing
@@ -1028,6 +1021,9 @@ Public Class FormDYP
 #End Region
 #Region "搜店家搜货"
     Public Sub GetShop() '收店家
+        ' The name is read before init, because init checks RadioButton3 and that handler can
+        ' empty TextBox1.
+        Dim shopname As String = TextBox1.Text
         Call init()
         Dim i, j, k As Integer
         i = 0
@@ -1035,7 +1031,7 @@ Public Class FormDYP
         k = 0
         For x As Integer = 0 To dataset1.Tables("link").Rows.Count - 1
             ' InStr with an empty search text returns 1, so an empty box lists every supplier.
-            If InStr(dataset1.Tables("link").Rows(x).Item(1), TextBox1.Text) > 0 Then
+            If InStr(dataset1.Tables("link").Rows(x).Item(1), shopname) > 0 Then
                 Dim hotecname, shopqq, urlhome As String
                 hotecname = dataset1.Tables("link").Rows(x).Item(1)
                 ' A DBNull host or QQ becomes an empty string, so the tag always has three "|"
@@ -1109,7 +1105,7 @@ Public Class FormDYP
         ' must follow the column order.
         Dim Sqlstr As String = "insert into search (searchname,yesorno,addtime) values(?,?,?)"
         Dim mycom As New OleDb.OleDbCommand(Sqlstr, connsql)
-        mycom.Parameters.AddWithValue("@searchname", TextBox1.Text)
+        mycom.Parameters.AddWithValue("@searchname", shopname)
         mycom.Parameters.AddWithValue("@yesorno", insattus)
         mycom.Parameters.AddWithValue("@addtime", CStr(Now()))
         mycom.ExecuteNonQuery()
@@ -1143,6 +1139,7 @@ Public Class FormDYP
         ' Spaces become "%", so the LIKE filter needs all the words in the given order: "a b"
         ' becomes "%a%b%".
         Dim srh2 As String = Replace(srh, " ", "%") '关键字
+        srh = Regex.Escape(srh).Replace("\ ", " ")
         Call init()
         If Not srh2 = "" Then
             Try
@@ -1227,13 +1224,14 @@ Public Class FormDYP
                         scnum = scnum + 1
                     End While
                     Dim aimtime As Long = DateDiff(DateInterval.Second, timenow, Now())
-                    MsgBox("查询完毕,时间：" & aimtime & "秒。扫描" & getshopnum & "家供应商,共有" & getshopnum & "家匹配记录。商品匹配：" & i & "件")
+                    MsgBox("查询完毕,时间：" & aimtime & "秒。扫描" & scnum & "家供应商,共有" & getshopnum & "家匹配记录。商品匹配：" & i & "件")
                     Panel1.Focus()
                 Else
                     MsgBox("对不起，没有您要查询的内容")
                 End If
                 connsql.Close()
             Catch ex As Exception
+                connsql.Close()
                 MsgBox("错误：请反馈错误信息")
             End Try
         Else
@@ -1245,6 +1243,9 @@ Public Class FormDYP
         Dim i As Integer = 0
         Dim k As Integer = 0
         Dim j, scnum As Integer
+        ' The keyword is read before init, because init checks RadioButton3 and that handler can
+        ' empty TextBox1.
+        Dim keyword As String = TextBox1.Text
         Call init()
         ' The search table is loaded into dataset1 once per run of the program. Later quick
         ' searches scan only the cached rows, so supplier changes made after the first search are
@@ -1261,7 +1262,7 @@ Public Class FormDYP
         k = 0
         scnum = 0
         Dim sh, srh As String
-        srh = Trim(TextBox1.Text)
+        srh = Regex.Escape(Trim(keyword)).Replace("\ ", " ")
         Dim countrow As Integer = dataset1.Tables("searchlink").Rows.Count
         If Not srh = "" Then
             For j = 0 To countrow - 1
@@ -1347,7 +1348,7 @@ Public Class FormDYP
 
             Next
             Dim aimtime As Long = DateDiff(DateInterval.Second, timenow, Now())
-            MsgBox("查询完毕,时间：" & aimtime & "秒。扫描" & k & "家供应商,共有" & k & "家匹配记录。商品匹配：" & i & "件")
+            MsgBox("查询完毕,时间：" & aimtime & "秒。扫描" & scnum & "家供应商,共有" & k & "家匹配记录。商品匹配：" & i & "件")
             Panel1.Focus()
         Else
             MsgBox("请输入查询关键字")

@@ -10,9 +10,9 @@ Public Class FormTypeset
     Public Sub initTypeset()
 
         ' TextFont is stored as "family|size|style", the format Save writes. The split needs all
-        ' three parts. CInt rounds the size to a whole point, so a saved "10.5" comes back as 10.
+        ' three parts. CSng keeps a fractional size such as "10.5".
         Dim FontName() As String = FormDYP.TextFont.Split("|")
-        Dim lsfont As New Font(FontName(0), CInt(FontName(1)), seForm.getRmStyle(FontName(2)))
+        Dim lsfont As New Font(FontName(0), CSng(FontName(1)), seForm.getRmStyle(FontName(2)))
         FontDialog1.Font = lsfont
         seForm.FontDialog1.Font = lsfont
 
@@ -20,10 +20,13 @@ Public Class FormTypeset
         ' current directory. It is written back into FormDYP so that Save keeps it.
         If String.IsNullOrEmpty(Trim(FormDYP.BorderImgPath)) Then FormDYP.BorderImgPath = DefaultBg
         lsBg = FormDYP.BorderImgPath
+        Dim oldBg As Image = Panel1.BackgroundImage
         Panel1.BackgroundImage = Image.FromFile(FormDYP.BorderImgPath)
+        If oldBg IsNot Nothing Then oldBg.Dispose()
 
         If String.IsNullOrEmpty(Trim(FormDYP.FatherBmp)) Then FormDYP.FatherBmp = DefaultProPic
         lspropic = FormDYP.FatherBmp
+        Dim oldPic As Image = PictureBox2.Image
         ' boolcut holds the lowercase text written by Save. "true" stretches the product picture
         ' to fill the box; any other value uses Zoom, which keeps the aspect ratio.
         If FormDYP.boolcut = "true" Then
@@ -37,13 +40,16 @@ Public Class FormTypeset
             PictureBox2.Image = Image.FromFile(FormDYP.FatherBmp)
             CheckBox1.Checked = False
         End If
+        If oldPic IsNot Nothing Then oldPic.Dispose()
         PictureBox2.Location = New Drawing.Point(FormDYP.py_x, FormDYP.py_y)
 
         If String.IsNullOrEmpty(Trim(FormDYP.ImgPath)) Then FormDYP.ImgPath = DefauleLogo
         lslogo = FormDYP.ImgPath
         Dim img As Image
         img = Image.FromFile(FormDYP.ImgPath)
+        Dim oldLogo As Image = PictureBox1.Image
         PictureBox1.Image = img
+        If oldLogo IsNot Nothing Then oldLogo.Dispose()
         PictureBox1.Size = New Drawing.Point(FormDYP.pic_Lwidth, FormDYP.pic_Lheight)
         PictureBox1.Location = New Drawing.Point(FormDYP.pic_x, FormDYP.pic_y)
         PictureBox1.SizeMode = PictureBoxSizeMode.Zoom
@@ -283,13 +289,17 @@ Public Class FormTypeset
         ' Click runs after Checked has already toggled. Checked uses the designer's 700x467 box;
         ' unchecked uses the image's own pixel size.
         Dim img As Image = Image.FromFile(lspropic)
+        Dim oldPic As Image = PictureBox2.Image
         If CheckBox1.Checked Then
             PictureBox2.Size = New Drawing.Size(700, 467)
+            PictureBox2.SizeMode = PictureBoxSizeMode.StretchImage
             PictureBox2.Image = img
         Else
             PictureBox2.Size = img.Size
+            PictureBox2.SizeMode = PictureBoxSizeMode.Zoom
             PictureBox2.Image = img
         End If
+        If oldPic IsNot Nothing Then oldPic.Dispose()
     End Sub
 
     Private Sub CheckBox2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBox2.Click
@@ -311,6 +321,7 @@ Public Class FormTypeset
     Private Sub Button8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button8.Click
         ' This toggles between the size last saved to FormDYP and the logo file's own pixel size.
         Dim LSimg As Image = Image.FromFile(lslogo)
+        Dim oldLogo As Image = PictureBox1.Image
         If Me.Button8.Text = "记忆大小" Then
             PictureBox1.Size = New Drawing.Size(FormDYP.pic_Lwidth, FormDYP.pic_Lheight)
             PictureBox1.Image = LSimg
@@ -320,6 +331,7 @@ Public Class FormTypeset
             PictureBox1.Image = LSimg
             Button8.Text = "记忆大小"
         End If
+        If oldLogo IsNot Nothing Then oldLogo.Dispose()
 
     End Sub
 

@@ -31,7 +31,7 @@ Public Class seForm
         ' list (56 for example) into 6.
         Dim fontarr() As String = Split(FormDYP.TextFont, "|")
         If fontarr.Length >= 3 Then
-            TextBox1.Font = New Font(fontarr(0), CInt(fontarr(1)), getRmStyle(fontarr(2)))
+            TextBox1.Font = New Font(fontarr(0), CSng(fontarr(1)), getRmStyle(fontarr(2)))
             FontDialog1.Font = TextBox1.Font
         End If
         Dim colorarr() As String = Split(FormDYP.TextColor, "|")
