@@ -20,9 +20,9 @@ Public Class AlbumCollector
         Dim setst As String = Nothing
         If Strmm <> "" Then
             Dim assreg As Regex = New Regex("<h4>(.*?)<\/h4>")
-            Dim ass As MatchCollection = assreg.Matches(Strmm)
-            For Each rek As Match In ass
-                setst = setst & rek.Value & "@"
+            Dim matches As MatchCollection = assreg.Matches(Strmm)
+            For Each m As Match In matches
+                setst = setst & m.Value & "@"
             Next
             assreg = Nothing
             If setst <> "" Then
@@ -64,9 +64,9 @@ Public Class AlbumCollector
         Dim setst As String = Nothing
         If Str <> "" Then
             Dim assreg As Regex = New Regex("<!-- CONTENT -->[\s\S]*?<!-- END CONTENT -->")
-            Dim ass As MatchCollection = assreg.Matches(Str)
-            For Each rek As Match In ass
-                setst = rek.Value
+            Dim matches As MatchCollection = assreg.Matches(Str)
+            For Each m As Match In matches
+                setst = m.Value
             Next
             assreg = Nothing
             setst = Replace(setst, "@", "")
@@ -86,9 +86,9 @@ Public Class AlbumCollector
         Dim i As Integer = 0
         Dim ge(uparr) As String
         Dim assreg As Regex = New Regex("http:\/\/(v|photo).yupoo.com\/.+?\.(gif|jpg|png)\b")
-        Dim ass As MatchCollection = assreg.Matches(Str1)
-        For Each rek As Match In ass
-            ge(i) = rek.Value
+        Dim matches As MatchCollection = assreg.Matches(Str1)
+        For Each m As Match In matches
+            ge(i) = m.Value
             i = i + 1
         Next
         assreg = Nothing
@@ -119,9 +119,9 @@ Public Class AlbumCollector
         Dim getlinkstr As String = ""
         If getstr <> "" Then
             Dim assreg As Regex = New Regex("href=.+?(\"")\B")
-            Dim ass As MatchCollection = assreg.Matches(getstr)
-            For Each rek As Match In ass
-                setst = Replace(Replace(Replace(rek.Value, "href", ""), "=", ""), """", "")
+            Dim matches As MatchCollection = assreg.Matches(getstr)
+            For Each m As Match In matches
+                setst = Replace(Replace(Replace(m.Value, "href", ""), "=", ""), """", "")
                 If InStr(setst, homeurl) Then
                     str4(i) = setst & "?style=story"
                 Else
@@ -141,9 +141,9 @@ Public Class AlbumCollector
     Public Function getsearlink(ByVal Str As String, ByVal homeurl As String)
         Dim setst As String = Nothing
         Dim assreg As Regex = New Regex("href=.+?(\"")\B")
-        Dim ass As MatchCollection = assreg.Matches(Str)
-        For Each rek As Match In ass
-            setst = Replace(Replace(Replace(rek.Value, "href", ""), "=", ""), """", "")
+        Dim matches As MatchCollection = assreg.Matches(Str)
+        For Each m As Match In matches
+            setst = Replace(Replace(Replace(m.Value, "href", ""), "=", ""), """", "")
             If InStr(setst, homeurl) <> 0 Then
                 setst = setst & "?style=story"
             Else
@@ -156,8 +156,8 @@ Public Class AlbumCollector
     Public Function RemoveHTML(ByVal strText)
         ' "." does not match a newline, so a tag split across lines is left in place.
         Dim assreg As Regex = New Regex("<.+?>")
-        Dim ass As MatchCollection = assreg.Matches(strText)
-        For Each rek As Match In ass
+        Dim matches As MatchCollection = assreg.Matches(strText)
+        For Each m As Match In matches
             ' The first Replace already removes every match; the loop repeats it once per match in
             ' the original text.
             strText = assreg.Replace(strText, "")
@@ -170,8 +170,8 @@ Public Class AlbumCollector
         ' Any tag whose name starts with "a", such as <abbr>, is removed as well; the link text is
         ' kept.
         Dim assreg As Regex = New Regex("<(\/){0,1}a[^<>]*>")
-        Dim ass As MatchCollection = assreg.Matches(stra)
-        For Each rek As Match In ass
+        Dim matches As MatchCollection = assreg.Matches(stra)
+        For Each m As Match In matches
             stra = assreg.Replace(stra, "")
         Next
         assreg = Nothing
@@ -180,8 +180,8 @@ Public Class AlbumCollector
 
     Public Function Removeh4(ByVal strh)
         Dim assreg As Regex = New Regex("<(\/){0,1}h4[^<>]*>")
-        Dim ass As MatchCollection = assreg.Matches(strh)
-        For Each rek As Match In ass
+        Dim matches As MatchCollection = assreg.Matches(strh)
+        For Each m As Match In matches
             strh = assreg.Replace(strh, "")
         Next
         assreg = Nothing
@@ -217,9 +217,9 @@ Public Class AlbumCollector
         End If
 
         Dim assreg As Regex = New Regex(strpattern)
-        Dim ass As MatchCollection = assreg.Matches(str)
-        For Each rek As Match In ass
-            strnum(i) = RemoveHTML(rek.Value)
+        Dim matches As MatchCollection = assreg.Matches(str)
+        For Each m As Match In matches
+            strnum(i) = RemoveHTML(m.Value)
             i = i + 1
         Next
         assreg = Nothing
@@ -233,8 +233,8 @@ Public Class AlbumCollector
         Dim i As Integer = 0
         If Strnn <> "" Then
             Dim assreg As Regex = New Regex("<h4>(.*?)<\/h4>")
-            Dim ass As MatchCollection = assreg.Matches(Strnn)
-            For Each rek As Match In ass
+            Dim matches As MatchCollection = assreg.Matches(Strnn)
+            For Each m As Match In matches
                 i = i + 1
             Next
             assreg = Nothing
@@ -254,17 +254,17 @@ Public Class AlbumCollector
         ' The pattern needs CRLF line ends inside the pager block; without a match only inurl is
         ' returned.
         Dim assreg As Regex = New Regex("<div class=""pages"">(.*\r\n)*<\/div>")
-        Dim ass As MatchCollection = assreg.Matches(htmlstr)
-        For Each rek As Match In ass
-            otherpagestr = rek.Value
+        Dim matches As MatchCollection = assreg.Matches(htmlstr)
+        For Each m As Match In matches
+            otherpagestr = m.Value
         Next
         assreg = Nothing
         If otherpagestr <> "" Then
             Dim photoest As String = Nothing
             Dim assreg2 As Regex = New Regex("\/photos\/.*?""")
-            Dim ass2 As MatchCollection = assreg2.Matches(otherpagestr)
-            For Each rek2 As Match In ass2
-                photoest = photoest & Replace(rek2.Value, """", "") & "@"
+            Dim matches2 As MatchCollection = assreg2.Matches(otherpagestr)
+            For Each m2 As Match In matches2
+                photoest = photoest & Replace(m2.Value, """", "") & "@"
             Next
             assreg2 = Nothing
             If photoest <> "" Then
@@ -310,9 +310,9 @@ Public Class AlbumCollector
                     strt = "<div class=""story-item clearfix"">[\s\S]*?<script type=""text\/javascript"">"
                 End If
                 Dim assreg As Regex = New Regex(strt)
-                Dim ass As MatchCollection = assreg.Matches(htmlstr)
-                For Each rek As Match In ass
-                    srtst2 = rek.Value
+                Dim matches As MatchCollection = assreg.Matches(htmlstr)
+                For Each m As Match In matches
+                    srtst2 = m.Value
                 Next
                 assreg = Nothing
                 srtst2 = GetImgLink(srtst2)
@@ -334,9 +334,9 @@ Public Class AlbumCollector
             ' The greedy (.*) can run past the first quote within one tag; matches are joined with
             ' no separator.
             Dim assreg As Regex = New Regex("<img [^<]*src=""(.*)""[^>]*>")
-            Dim ass As MatchCollection = assreg.Matches(cont)
-            For Each rek As Match In ass
-                srtst = srtst & rek.Value
+            Dim matches As MatchCollection = assreg.Matches(cont)
+            For Each m As Match In matches
+                srtst = srtst & m.Value
             Next
             assreg = Nothing
         Else
@@ -457,9 +457,9 @@ Public Class AlbumCollector
                 Dim strn As String = Nothing
                 Dim namestr1 As String = Nothing
                 Dim assreg As Regex = New Regex("<title>(.*?)<\/title>")
-                Dim ass As MatchCollection = assreg.Matches(urlpage)
-                For Each rek As Match In ass
-                    strn = rek.Value
+                Dim matches As MatchCollection = assreg.Matches(urlpage)
+                For Each m As Match In matches
+                    strn = m.Value
                 Next
                 assreg = Nothing
                 If strn <> "" Then
@@ -528,9 +528,9 @@ Public Class AlbumCollector
     Public Function CheckUrl(ByVal url As String) As Boolean
         ' The pattern is anchored only at the start, so anything may follow a valid prefix.
         Dim strreg As String = "^http(s)?:\/\/([\w-]+\.)+[\w-]+(\/[\w- .\/?%&=]*)?"
-        Dim ass As Regex = New Regex(strreg)
-        Dim yyy As Match = ass.Match(url)
-        Return yyy.Success
+        Dim reg As Regex = New Regex(strreg)
+        Dim m As Match = reg.Match(url)
+        Return m.Success
     End Function
 
     ''' <summary>
@@ -669,9 +669,9 @@ Public Class AlbumCollector
     Public Function GetHomeTitle(ByVal htmlpagecon As String, ByVal homeurl As String) As String
         Dim hometitle As String = Nothing
         Dim assreg As Regex = New Regex("<title>[\s\S]*?<\/title>")
-        Dim ass As MatchCollection = assreg.Matches(htmlpagecon)
-        For Each rek As Match In ass
-            hometitle = rek.Value
+        Dim matches As MatchCollection = assreg.Matches(htmlpagecon)
+        For Each m As Match In matches
+            hometitle = m.Value
         Next
         assreg = Nothing
         hometitle = Replace(hometitle, "<title>", "")
@@ -880,9 +880,9 @@ Public Class AlbumCollector
             If config <> "" Then
                 Dim fiststr As String = "<" & strsearch & "[^>]*>(.*?)<\/" & strsearch & ">"
                 Dim assreg As Regex = New Regex(fiststr)
-                Dim ass As MatchCollection = assreg.Matches(config)
-                For Each rek As Match In ass
-                    sa = rek.Value
+                Dim matches As MatchCollection = assreg.Matches(config)
+                For Each m As Match In matches
+                    sa = m.Value
                 Next
                 assreg = Nothing
             Else
@@ -913,9 +913,9 @@ Public Class AlbumCollector
             End If
             Dim strt As String = "<h4><a[^>]*>(.*?)" & keystr & "(.*?)<\/h4>"
             Dim assreg As Regex = New Regex(strt)
-            Dim ass As MatchCollection = assreg.Matches(constr)
-            For Each rek As Match In ass
-                searstr = rek.Value
+            Dim matches As MatchCollection = assreg.Matches(constr)
+            For Each m As Match In matches
+                searstr = m.Value
             Next
             assreg = Nothing
         Else
@@ -1168,9 +1168,9 @@ As Bitmap
         End If
         If Str <> "" Then
             assreg = New Regex("<a[^>]*><img(.*?)" & getkey & "(.*?)\/><\/a>")
-            Dim ass As MatchCollection = assreg.Matches(Str)
-            For Each rek As Match In ass
-                setst = setst & rek.Value & "|"
+            Dim matches As MatchCollection = assreg.Matches(Str)
+            For Each m As Match In matches
+                setst = setst & m.Value & "|"
             Next
             assreg = Nothing
         Else
@@ -1183,9 +1183,9 @@ As Bitmap
         Dim setst As String = Nothing
         If Str <> "" Then
             Dim assreg As Regex = New Regex("<img[^>]*\/>")
-            Dim ass As MatchCollection = assreg.Matches(Str)
-            For Each rek As Match In ass
-                setst = rek.Value
+            Dim matches As MatchCollection = assreg.Matches(Str)
+            For Each m As Match In matches
+                setst = m.Value
             Next
             assreg = Nothing
 
@@ -1199,9 +1199,9 @@ As Bitmap
         Dim setst As String = Nothing
         If Str <> "" Then
             Dim assreg As Regex = New Regex("http:\/\/(v|photo).yupoo.com\/.+?\.(gif|jpg|png)\b")
-            Dim ass As MatchCollection = assreg.Matches(Str)
-            For Each rek As Match In ass
-                setst = rek.Value
+            Dim matches As MatchCollection = assreg.Matches(Str)
+            For Each m As Match In matches
+                setst = m.Value
             Next
             assreg = Nothing
         Else
@@ -1213,9 +1213,9 @@ As Bitmap
         Dim setst As String = Nothing
         If Str <> "" Then
             Dim assreg As Regex = New Regex("href=.+?(\"")\B")
-            Dim ass As MatchCollection = assreg.Matches(Str)
-            For Each rek As Match In ass
-                setst = Replace(Replace(Replace(rek.Value, "href", ""), "=", ""), """", "")
+            Dim matches As MatchCollection = assreg.Matches(Str)
+            For Each m As Match In matches
+                setst = Replace(Replace(Replace(m.Value, "href", ""), "=", ""), """", "")
                 If InStr(setst, "http://") <> 0 Then
                     setst = setst
                 Else
@@ -1233,10 +1233,10 @@ As Bitmap
         Dim setst As String = Nothing
         If Str <> "" Then
             Dim assreg As Regex = New Regex("alt=.+?(\"")\B")
-            Dim ass As MatchCollection = assreg.Matches(Str)
-            For Each rek As Match In ass
+            Dim matches As MatchCollection = assreg.Matches(Str)
+            For Each m As Match In matches
                 ' "=" and quotes are also removed from inside the alt text itself.
-                setst = Replace(Replace(Replace(rek.Value, "alt", ""), "=", ""), """", "")
+                setst = Replace(Replace(Replace(m.Value, "alt", ""), "=", ""), """", "")
 
             Next
             assreg = Nothing
