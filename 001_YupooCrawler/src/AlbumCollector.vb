@@ -41,13 +41,13 @@ Public Class AlbumCollector
     Public Function Getpagehtml(ByVal url) 'string
         If url <> "" Then
             If CheckUrl(url) = True Then
-                Dim Myr As New System.Uri(url)
-                Dim wq As System.Net.HttpWebRequest = Net.WebRequest.Create(Myr)
-                wq.Method = "GET"
-                Using qw As Net.HttpWebResponse = wq.GetResponse
-                    wq.KeepAlive = False
-                    Dim er As StreamReader = New StreamReader(qw.GetResponseStream, System.Text.Encoding.UTF8)
-                    Return er.ReadToEnd
+                Dim uri As New System.Uri(url)
+                Dim request As System.Net.HttpWebRequest = Net.WebRequest.Create(uri)
+                request.Method = "GET"
+                Using response As Net.HttpWebResponse = request.GetResponse
+                    request.KeepAlive = False
+                    Dim reader As StreamReader = New StreamReader(response.GetResponseStream, System.Text.Encoding.UTF8)
+                    Return reader.ReadToEnd
                 End Using
             Else
                 Return ""
@@ -77,29 +77,28 @@ Public Class AlbumCollector
     End Function
 
     ''' <summary>
-    ''' ge has uparr+1 slots, so uparr must be at least the number of matches minus one or the loop
+    ''' imgs has uparr+1 slots, so uparr must be at least the number of matches minus one or the loop
     ''' raises IndexOutOfRangeException.
     ''' </summary>
     Public Sub getsmallimg(ByVal objform As Object, ByVal Str As String, ByVal uparr As Integer)
         '上下页面内容，提取图片地址
-        Dim Str1 As String = Replace(Str, "http://v.yupoo.com/img/icon_lock.gif", "")
+        Dim unlocked As String = Replace(Str, "http://v.yupoo.com/img/icon_lock.gif", "")
         Dim i As Integer = 0
-        Dim ge(uparr) As String
+        Dim imgs(uparr) As String
         Dim assreg As Regex = New Regex("http:\/\/(v|photo).yupoo.com\/.+?\.(gif|jpg|png)\b")
-        Dim matches As MatchCollection = assreg.Matches(Str1)
+        Dim matches As MatchCollection = assreg.Matches(unlocked)
         For Each m As Match In matches
-            ge(i) = m.Value
+            imgs(i) = m.Value
             i = i + 1
         Next
         assreg = Nothing
         ' objform is late-bound and must expose a writable qimgstr member.
-        objform.qimgstr = ge
+        objform.qimgstr = imgs
     End Sub
 
     Public Function geturlhome(ByVal str)
         Dim arr() As String = str.Split(New Char() {"/"c})
-        Dim i As Integer
-        If arr.GetUpperBound(i) = 2 Then
+        If arr.GetUpperBound(0) = 2 Then
             Return str
         Else
             Return arr(0) & "//" & arr(2)
@@ -113,7 +112,7 @@ Public Class AlbumCollector
     Public Sub getdetaillink(ByVal objform As Object, ByVal Str As String, ByVal homeurl As String, ByVal uparr As Integer)
         '活的网页连接地址
         Dim i As Integer = 0
-        Dim str4() As String = New String(uparr) {}
+        Dim links() As String = New String(uparr) {}
         Dim getstr As String = geth4(Str)
         Dim setst As String
         Dim getlinkstr As String = ""
@@ -123,14 +122,14 @@ Public Class AlbumCollector
             For Each m As Match In matches
                 setst = Replace(Replace(Replace(m.Value, "href", ""), "=", ""), """", "")
                 If InStr(setst, homeurl) Then
-                    str4(i) = setst & "?style=story"
+                    links(i) = setst & "?style=story"
                 Else
-                    str4(i) = homeurl & setst & "?style=story"
+                    links(i) = homeurl & setst & "?style=story"
                 End If
                 i = i + 1
             Next
             ' qlinkstr is assigned only when the page has at least one heading.
-            objform.qlinkstr = str4
+            objform.qlinkstr = links
             assreg = Nothing
         End If
     End Sub
@@ -189,24 +188,24 @@ Public Class AlbumCollector
     End Function
 
     ''' <summary>
-    ''' str3 must have room for every heading title, as in getsmallimg.
+    ''' titles must have room for every heading title, as in getsmallimg.
     ''' </summary>
     Public Sub GetTitle(ByVal objform As Object, ByVal Str As String, ByVal uparr As Integer)
-        Dim str3(uparr) As String
+        Dim titles(uparr) As String
         Dim i As Integer
         Dim setst As String = geth4(Str)
         If setst <> "" Then
             Dim arr() As String = Removea(Removeh4(setst)).Split("@")
-            For i = 0 To arr.GetUpperBound(i)
-                str3(i) = arr(i)
+            For i = 0 To arr.GetUpperBound(0)
+                titles(i) = arr(i)
             Next
         End If
-        objform.qtitlestr = str3
+        objform.qtitlestr = titles
     End Sub
 
     Public Sub getimgnum(ByVal objform As Object, ByVal str As String, ByVal homeurl As String, ByVal uparr As Integer)
         Dim i As Integer = 0
-        Dim strnum(uparr) As String
+        Dim nums(uparr) As String
         Dim strpattern As String
         ' On the v host counts sit in <b>, elsewhere in <strong>; every such element on the page
         ' is taken, in order.
@@ -219,11 +218,11 @@ Public Class AlbumCollector
         Dim assreg As Regex = New Regex(strpattern)
         Dim matches As MatchCollection = assreg.Matches(str)
         For Each m As Match In matches
-            strnum(i) = RemoveHTML(m.Value)
+            nums(i) = RemoveHTML(m.Value)
             i = i + 1
         Next
         assreg = Nothing
-        objform.qimgnumstr = strnum
+        objform.qimgnumstr = nums
     End Sub
 
     ''' <summary>
@@ -260,28 +259,28 @@ Public Class AlbumCollector
         Next
         assreg = Nothing
         If otherpagestr <> "" Then
-            Dim photoest As String = Nothing
+            Dim linklist As String = Nothing
             Dim assreg2 As Regex = New Regex("\/photos\/.*?""")
             Dim matches2 As MatchCollection = assreg2.Matches(otherpagestr)
             For Each m2 As Match In matches2
-                photoest = photoest & Replace(m2.Value, """", "") & "@"
+                linklist = linklist & Replace(m2.Value, """", "") & "@"
             Next
             assreg2 = Nothing
-            If photoest <> "" Then
-                Dim arra() As String = photoest.Split("@")
-                Dim intdd As Integer = arra.GetUpperBound(intdd)
-                If intdd <> 0 Then
+            If linklist <> "" Then
+                Dim links() As String = linklist.Split("@")
+                Dim lastIndex As Integer = links.GetUpperBound(0)
+                If lastIndex <> 0 Then
                     ' The list ends with "@", so splitting leaves an empty tail: links p2, p3 and
                     ' p4 give four entries, and k runs 0 to 1, keeping p2 and p3 only.
-                    For k As Integer = 0 To intdd - 2
-                        If k = intdd - 2 Then
-                            otherpageacc = otherpageacc & (homeurl & arra(k))
+                    For k As Integer = 0 To lastIndex - 2
+                        If k = lastIndex - 2 Then
+                            otherpageacc = otherpageacc & (homeurl & links(k))
                         Else
-                            otherpageacc = otherpageacc & (homeurl & arra(k)) & "@"
+                            otherpageacc = otherpageacc & (homeurl & links(k)) & "@"
                         End If
                     Next
                 Else
-                    otherpageacc = arra(intdd)
+                    otherpageacc = links(lastIndex)
                 End If
 
                 Return inurl & "@" & otherpageacc
@@ -294,7 +293,7 @@ Public Class AlbumCollector
     End Function
 
     Public Function GetOnlyPageImg(ByVal weburl, ByVal homeurl)
-        Dim srtst2 As String = Nothing
+        Dim imghtml As String = Nothing
         Dim htmlstr As String = Nothing
         If weburl <> "" Then
             htmlstr = Getpagehtml(weburl)
@@ -312,37 +311,36 @@ Public Class AlbumCollector
                 Dim assreg As Regex = New Regex(strt)
                 Dim matches As MatchCollection = assreg.Matches(htmlstr)
                 For Each m As Match In matches
-                    srtst2 = m.Value
+                    imghtml = m.Value
                 Next
                 assreg = Nothing
-                srtst2 = GetImgLink(srtst2)
+                imghtml = GetImgLink(imghtml)
             Else
                 ' Status texts are returned in place of image HTML, and GetAllImg concatenates
                 ' them with the results.
-                srtst2 = "采集页面内容为空"
+                imghtml = "采集页面内容为空"
             End If
         Else
-            srtst2 = "采集页面链接为空"
+            imghtml = "采集页面链接为空"
         End If
-        Return srtst2
+        Return imghtml
     End Function
 
     Public Function GetImgLink(ByVal cont)
-        Dim srtst As String = ""
+        Dim imgtags As String = ""
         If cont <> "" Then
-            Dim imgp As String = Nothing
             ' The greedy (.*) can run past the first quote within one tag; matches are joined with
             ' no separator.
             Dim assreg As Regex = New Regex("<img [^<]*src=""(.*)""[^>]*>")
             Dim matches As MatchCollection = assreg.Matches(cont)
             For Each m As Match In matches
-                srtst = srtst & m.Value
+                imgtags = imgtags & m.Value
             Next
             assreg = Nothing
         Else
-            srtst = ""
+            imgtags = ""
         End If
-        Return srtst
+        Return imgtags
     End Function
 
     Function GetAllImg(ByVal allurl, ByVal homeurl)
@@ -350,7 +348,7 @@ Public Class AlbumCollector
         If InStr(allurl, "@") Then
             Dim arr() As String = allurl.Split(New Char() {"@"c})
             Dim i As Integer
-            For i = 0 To arr.GetUpperBound(i)
+            For i = 0 To arr.GetUpperBound(0)
                 imgstr = imgstr & GetOnlyPageImg(arr(i), homeurl)
             Next
         Else
@@ -467,21 +465,21 @@ Public Class AlbumCollector
                     strn = Replace(strn, "</title>", "")
                     Dim ii As Integer
                     Dim i As Integer
-                    Dim str23() As String
+                    Dim parts() As String
                     If homeurl = "http://v.yupoo.com" Then
                         ii = 2
-                        str23 = strn.Split("_")
+                        parts = strn.Split("_")
                     Else
                         ii = 2
-                        str23 = strn.Split("-")
+                        parts = strn.Split("-")
                     End If
                     ' The last two separated parts are dropped: "A_B_C_D" keeps "A_B"; with fewer
                     ' than three parts the loop does not run.
-                    For i = 0 To str23.GetUpperBound(i) - ii
+                    For i = 0 To parts.GetUpperBound(0) - ii
                         If i = 0 Then
-                            namestr1 = Trim(str23(i))
+                            namestr1 = Trim(parts(i))
                         Else
-                            namestr1 = namestr1 & "_" & Trim(str23(i))
+                            namestr1 = namestr1 & "_" & Trim(parts(i))
                         End If
                     Next
                     Return SanitizeFileName(namestr1)
@@ -502,27 +500,27 @@ Public Class AlbumCollector
     ''' False.
     ''' </summary>
     Public Function checkin(ByVal a As String, ByVal b As String)
-        Dim sig As Boolean = False
+        Dim found As Boolean = False
         If (a <> "") Then
             If (b <> "") Then
-                Dim ark() As String
-                ark = a.Split(",")
-                Dim maxup As Integer
-                maxup = ark.GetUpperBound(maxup)
+                Dim items() As String
+                items = a.Split(",")
+                Dim lastIndex As Integer
+                lastIndex = items.GetUpperBound(0)
                 Dim j As Integer
-                For j = 0 To maxup
-                    If Trim(ark(j)) = b Then
-                        sig = True
+                For j = 0 To lastIndex
+                    If Trim(items(j)) = b Then
+                        found = True
                         Exit For
                     End If
                 Next
             Else
-                sig = False
+                found = False
             End If
         Else
-            sig = False
+            found = False
         End If
-        Return sig
+        Return found
     End Function
 
     Public Function CheckUrl(ByVal url As String) As Boolean
@@ -542,14 +540,14 @@ Public Class AlbumCollector
             ' The host is checked as a substring anywhere in the URL, not only in the host part.
             If InStr(inurl, "v.yupoo.com") <> 0 Or InStr(inurl, "www.yupoo.com") <> 0 Then
                 Dim arr() As String = inurl.Split("/")
-                Dim intt As Integer = arr.GetUpperBound(intt)
-                If intt >= 5 AndAlso arr(5) = "albums" Then
+                Dim lastIndex As Integer = arr.GetUpperBound(0)
+                If lastIndex >= 5 AndAlso arr(5) = "albums" Then
                     ' Eight parts means a trailing slash or a query after it; ".../albums/9"
                     ' without a slash fails unless its last part holds "?style=".
-                    If intt = 7 Then
+                    If lastIndex = 7 Then
                         Return True
                     Else
-                        If InStr(arr(intt), "?style=") <> 0 Then
+                        If InStr(arr(lastIndex), "?style=") <> 0 Then
                             Return True
                         Else
                             Return False
@@ -616,11 +614,11 @@ Public Class AlbumCollector
                     Else
                         ' For a user subdomain, its first label is taken as the user name in the
                         ' rebuilt path.
-                        Dim sarrtt() As String = arr(2).Split(".")
+                        Dim hostParts() As String = arr(2).Split(".")
                         If InStr(hosturl, ".v.yupoo.com") Then
-                            Return "http://v.yupoo.com" & "/photos/" & sarrtt(0) & "/albums/"
+                            Return "http://v.yupoo.com" & "/photos/" & hostParts(0) & "/albums/"
                         Else
-                            Return "http://www.yupoo.com" & "/photos/" & sarrtt(0) & "/albums/"
+                            Return "http://www.yupoo.com" & "/photos/" & hostParts(0) & "/albums/"
                         End If
                     End If
                 Else
@@ -901,9 +899,9 @@ Public Class AlbumCollector
 
     Public Function searchkeyfunc(ByVal constr As String, ByVal searchkey As String, ByVal searhomeurl As String) As String
         Dim keystr As String
-        Dim searstr As String = Nothing
+        Dim found As String = Nothing
         Dim str As String = Nothing
-        Dim ramstr As String = Nothing
+        Dim link As String = Nothing
         ' Spaces become "(.*?)", so the words must appear in order with anything between; other
         ' characters in the key are matched as they are.
         keystr = Regex.Escape(Trim(searchkey)).Replace("\ ", " ")
@@ -915,18 +913,18 @@ Public Class AlbumCollector
             Dim assreg As Regex = New Regex(strt)
             Dim matches As MatchCollection = assreg.Matches(constr)
             For Each m As Match In matches
-                searstr = m.Value
+                found = m.Value
             Next
             assreg = Nothing
         Else
-            searstr = ""
+            found = ""
         End If
-        If searstr <> "" Then
+        If found <> "" Then
             ' "@" is removed from the title so the first "@" in the result always separates the
             ' title from the link.
-            str = Replace(Removea(Removeh4(searstr)), "@", "")
-            ramstr = getsearlink(searstr, searhomeurl)
-            Return str & "@" & ramstr
+            str = Replace(Removea(Removeh4(found)), "@", "")
+            link = getsearlink(found, searhomeurl)
+            Return str & "@" & link
         Else
             Return ""
         End If
@@ -954,7 +952,7 @@ As Bitmap
 
         If boolcut = True Or boolpicmark = True Or booltextmark = True Then
             Dim colorTextbrush As Color = Color.FromArgb(ALPHA, colorIn.R, colorIn.G, colorIn.B)
-            Dim aa As New SolidBrush(colorTextbrush)
+            Dim textBrush As New SolidBrush(colorTextbrush)
             Dim fontText As Font
             fontText = fontIn
             Dim t_x As Integer = 10
@@ -977,19 +975,18 @@ As Bitmap
                 Else
                     width = limtwidth
                 End If
-                Dim rgbImg As Image = Nothing
-                Dim aaaa As Double = 0
+                Dim ratio As Double = 0
                 If tmpBmp.Width = width Then
                     height = tmpBmp.Height
                 Else
                     If tmpBmp.Width > width Then
-                        ' The height keeps the aspect ratio: 1000x600 to width 750 gives aaaa 0.25
-                        ' and height 450; 500x300 to 750 gives aaaa 0.5 and height 450.
-                        aaaa = (tmpBmp.Width - width) / tmpBmp.Width
-                        height = tmpBmp.Height * (1 - aaaa)
+                        ' The height keeps the aspect ratio: 1000x600 to width 750 gives ratio 0.25
+                        ' and height 450; 500x300 to 750 gives ratio 0.5 and height 450.
+                        ratio = (tmpBmp.Width - width) / tmpBmp.Width
+                        height = tmpBmp.Height * (1 - ratio)
                     Else
-                        aaaa = (width - tmpBmp.Width) / tmpBmp.Width
-                        height = tmpBmp.Height * (1 + aaaa)
+                        ratio = (width - tmpBmp.Width) / tmpBmp.Width
+                        height = tmpBmp.Height * (1 + ratio)
                     End If
                 End If
 
@@ -1009,7 +1006,7 @@ As Bitmap
         0, 0, picmark.Width, picmark.Height, GraphicsUnit.Pixel)
                     End If
                     If booltextmark = True Then
-                        g.DrawString(textmark, fontText, aa, t_x, t_y)
+                        g.DrawString(textmark, fontText, textBrush, t_x, t_y)
                     End If
                     g.Dispose()
                     ResultBmp = bm
@@ -1044,12 +1041,12 @@ As Bitmap
                     0, 0, picmark.Width, picmark.Height, GraphicsUnit.Pixel)
                 End If
                 If booltextmark = True Then
-                    g.DrawString(textmark, fontText, aa, t_x, t_y)
+                    g.DrawString(textmark, fontText, textBrush, t_x, t_y)
                 End If
                 g.Dispose()
                 ResultBmp = tmpBmp
             End If
-            aa.Dispose()
+            textBrush.Dispose()
             Return ResultBmp
         Else
             Return FatherBmp
@@ -1103,7 +1100,7 @@ As Bitmap
         ' Unlike CYPPWatermark, the text here is always fully opaque; ALPHA affects only the
         ' picture mark.
         Dim colorTextbrush As Color = Color.FromArgb(255, colorIn.R, colorIn.G, colorIn.B)
-        Dim aa As New SolidBrush(colorTextbrush)
+        Dim textBrush As New SolidBrush(colorTextbrush)
         Dim fontText As Font
         fontText = fontIn
 
@@ -1146,10 +1143,10 @@ As Bitmap
         New Rectangle(pic_x, pic_y, pic_Lwidth, pic_Lheight))
         End If
         If booltextmark = True Then
-            g.DrawString(texts, fontText, aa, t_x, t_y)
+            g.DrawString(texts, fontText, textBrush, t_x, t_y)
         End If
         g.Dispose()
-        aa.Dispose()
+        textBrush.Dispose()
         Return BGBmp
     End Function
 
@@ -1303,11 +1300,11 @@ As Bitmap
         Return str
     End Function
 
-    Public Function arrallisnum(ByVal strxxx As String)
-        Dim str() As String = strxxx.Split(",")
+    Public Function arrallisnum(ByVal list As String)
+        Dim str() As String = list.Split(",")
         Dim issig As Boolean = True
         Dim i As Integer
-        For i = 0 To str.GetUpperBound(i)
+        For i = 0 To str.GetUpperBound(0)
 
             ' IsNumeric also accepts decimals such as "2.5", which CInt in GetArrIntSum rounds to
             ' even (2); an empty item fails the check.
@@ -1323,11 +1320,11 @@ As Bitmap
     ''' <summary>
     ''' "5,5,2" gives 12; any item CInt cannot convert raises an exception.
     ''' </summary>
-    Public Function GetArrIntSum(ByVal strxxx1 As String)
-        Dim str() As String = strxxx1.Split(",")
+    Public Function GetArrIntSum(ByVal list As String)
+        Dim str() As String = list.Split(",")
         Dim i, allsum As Integer
         allsum = 0
-        For i = 0 To str.GetUpperBound(i)
+        For i = 0 To str.GetUpperBound(0)
             allsum = allsum + CInt(str(i))
         Next
         Return allsum
@@ -1336,21 +1333,21 @@ As Bitmap
     ''' <summary>
     ''' Drops the last item: "5,5,2" gives "5,5"; a list with no comma gives "".
     ''' </summary>
-    Public Function CutLastArr(ByVal strxxx3 As String)
-        Dim strg As String = ""
-        If InStr(strxxx3, ",") > 0 Then
-            Dim strd() As String = strxxx3.Split(",")
+    Public Function CutLastArr(ByVal list As String)
+        Dim result As String = ""
+        If InStr(list, ",") > 0 Then
+            Dim items() As String = list.Split(",")
             Dim i As Integer
-            Dim tt As Integer = strd.GetUpperBound(i) - 1
-            For i = 0 To tt
+            Dim last As Integer = items.GetUpperBound(0) - 1
+            For i = 0 To last
                 If i = 0 Then
-                    strg = strd(i)
+                    result = items(i)
                 Else
-                    strg = strg & "," & strd(i)
+                    result = result & "," & items(i)
                 End If
             Next
         End If
-        Return strg
+        Return result
     End Function
 
 #End Region
