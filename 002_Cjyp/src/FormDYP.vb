@@ -531,56 +531,55 @@ Public Class FormDYP
         Button2.Visible = False
         Label4.Visible = False : Label6.ForeColor = Color.Green
         SelectNum = "" : SelectName = ""
-        Dim cmd_ As String = Nothing
+        Dim selectlinks As String = Nothing
         Dim cmd_item As String = "cmd_putong"
         Dim img_cut As Image = Nothing
-        Dim arrbool As String = Nothing
+        Dim newdownids As String = Nothing
         ' Builds three parallel "@"-joined lists from the ticked albums: counts, titles and album
-        ' links. Titles have "@" removed so that splitting cmd_ and SelectName on "@" gives arrays
-        ' of equal length, with gotitle(j) and gonumber(j) naming the same album.
+        ' links. Titles have "@" removed so that splitting selectlinks and SelectName on "@" gives
+        ' arrays of equal length, with linkarr(j) and namearr(j) naming the same album.
         For i As Integer = 0 To numcheckbox - 1
             If lsarr(i).Checked = True Then
                 If SelectNum = "" Then
-                    SelectNum = SelectNum & lsarr(i).Text : SelectName = SelectName & Replace(qtitlestr(i), "@", "") : cmd_ = lsarr(i).Tag
+                    SelectNum = SelectNum & lsarr(i).Text : SelectName = SelectName & Replace(qtitlestr(i), "@", "") : selectlinks = lsarr(i).Tag
                 Else
-                    SelectNum = SelectNum & "@" & lsarr(i).Text : SelectName = SelectName & "@" & Replace(qtitlestr(i), "@", "") : cmd_ = cmd_ & "@" & lsarr(i).Tag
+                    SelectNum = SelectNum & "@" & lsarr(i).Text : SelectName = SelectName & "@" & Replace(qtitlestr(i), "@", "") : selectlinks = selectlinks & "@" & lsarr(i).Tag
                 End If
-                ' arrbool collects only indices not yet in downokidstr, so each thumbnail gets its
-                ' download mark once. Example: a first run over albums 0 and 2 leaves downokidstr
-                ' as "0,2". A second run over 2 and 3 sets arrbool to "3" and downokidstr to
-                ' "0,2,3". init empties downokidstr when a new album list is loaded.
+                ' newdownids collects only indices not yet in downokidstr, so each thumbnail gets
+                ' its download mark once. Example: a first run over albums 0 and 2 leaves
+                ' downokidstr as "0,2". A second run over 2 and 3 sets newdownids to "3" and
+                ' downokidstr to "0,2,3". init empties downokidstr when a new album list is loaded.
                 If Not caiji.checkin(downokidstr, CStr(i)) Then
-                    If Not arrbool = "" Then
-                        arrbool = arrbool & "," & CStr(i)
+                    If Not newdownids = "" Then
+                        newdownids = newdownids & "," & CStr(i)
                     Else
-                        arrbool = CStr(i)
+                        newdownids = CStr(i)
                     End If
                 End If
             End If
         Next
-        If Not arrbool = "" Then
+        If Not newdownids = "" Then
             If Not downokidstr = "" Then
-                downokidstr = downokidstr & "," & arrbool
+                downokidstr = downokidstr & "," & newdownids
             Else
-                downokidstr = arrbool
+                downokidstr = newdownids
             End If
         End If
 
-        ' cmd_ stays empty when no album is ticked.
-        If Not cmd_ = "" Then
-            Dim gotitle() As String = cmd_.Split("@")
-            Dim gonumber() As String = SelectName.Split("@")
-            Dim xh As Integer = 0
-            Dim xhok As String = ""
+        ' selectlinks stays empty when no album is ticked.
+        If Not selectlinks = "" Then
+            Dim linkarr() As String = selectlinks.Split("@")
+            Dim namearr() As String = SelectName.Split("@")
+            Dim downcount As Integer = 0
+            Dim folder As String = ""
             ProgressBar1.Visible = True
             Dim i As Integer = 0
             Dim path As String = ""
             Dim img As Image = Nothing
             Dim textstyle As Font = Nothing
             Dim ep As EncoderParameters = Nothing
-            Dim jqj As ImageCodecInfo = Nothing
-            Dim sum As Image = Nothing
-            Dim lockitem As String = Nothing
+            Dim jpegcodec As ImageCodecInfo = Nothing
+            Dim frameimg As Image = Nothing
             Dim imgmarkboo As Boolean
             Dim textmarkbool As Boolean
             Dim markcolor As Color
@@ -609,11 +608,11 @@ Public Class FormDYP
                 Dim fontarr() As String = TextFont.Split("|")
                 textstyle = New Font(fontarr(0), CSng(fontarr(1)), seForm.getRmStyle(fontarr(2)))
                 img = Image.FromFile(ImgPath)
-                Dim bp() As ImageCodecInfo = ImageCodecInfo.GetImageEncoders()
+                Dim codecs() As ImageCodecInfo = ImageCodecInfo.GetImageEncoders()
                 ep = New EncoderParameters
-                For Each fz As ImageCodecInfo In bp
-                    If fz.MimeType = "image/jpeg" Then
-                        jqj = fz
+                For Each codec As ImageCodecInfo In codecs
+                    If codec.MimeType = "image/jpeg" Then
+                        jpegcodec = codec
                     End If
                 Next
                 ' Marked images are always saved with the JPEG encoder at quality 100, while the
@@ -621,7 +620,7 @@ Public Class FormDYP
                 ep.Param(0) = New EncoderParameter(Encoder.Quality, 100L)
                 If BorderOpen = "true" Then
                     cmd_item = "cmd_bordermark"
-                    sum = Image.FromFile(BorderImgPath)
+                    frameimg = Image.FromFile(BorderImgPath)
                     If boolcut = "true" Then
                         ' Framed images use a fixed 700 x 467 canvas when boolcut is "true", and
                         ' otherwise the configured limtWidth by limtHeight.
@@ -643,7 +642,7 @@ Public Class FormDYP
                     cmd_item = "cmd_wartermark"
                 End If
             End If
-            Dim xhmoney As String = "" : Dim xhimg As String = "" : Dim xhquxtitle As String = ""
+            Dim titlelist As String = "" : Dim prefixlist As String = "" : Dim countlist As String = ""
             ' TextBox2 sets how images are split into name groups. A single number N above 0 starts
             ' a new name prefix after every N images. A comma list such as "3,5,2" gives the size of
             ' each group in order. Anything else, or an empty box, keeps one prefix per album.
@@ -651,7 +650,7 @@ Public Class FormDYP
             Dim cmd_num, cmd_text As Boolean
             cmd_num = False : cmd_text = False
             Dim sortarr As String() = Nothing
-            For j As Integer = i To gotitle.GetUpperBound(0)
+            For j As Integer = i To linkarr.GetUpperBound(0)
                 ' Both flags are worked out again for every album, because the count check below
                 ' may switch cmd_text off for one album whose image count does not match.
                 cmd_num = False : cmd_text = False
@@ -667,31 +666,31 @@ Public Class FormDYP
                     End If
                 End If
                 Dim imgnum As Integer = 0
-                xhok = downpath
-                ' Commas, both ASCII and full-width, are stripped because xhmoney joins titles
+                folder = downpath
+                ' Commas, both ASCII and full-width, are stripped because titlelist joins titles
                 ' with "," and is written to the album's text file, where a comma inside a title
                 ' would split it.
-                Dim pic_title As String = caiji.GetShowTitle(gotitle(j), homeurl)
+                Dim pic_title As String = caiji.GetShowTitle(linkarr(j), homeurl)
                 pic_title = pic_title.Replace(",", "").Replace("，", "")
                 Dim pic_dir As String = ToFolderName(pic_title)
-                xhmoney = "" : xhimg = "" : xhquxtitle = ""
+                titlelist = "" : prefixlist = "" : countlist = ""
                 ' The folder layout is downpath/[supplier]/[album], and either level can be
                 ' switched off. downpath ends with a separator, so names are appended to it
                 ' directly.
                 If creatfile = "true" Then '建文件夹
-                    xhok = xhok & ToFolderName(hometitle) & "/" '文件夹路径
+                    folder = folder & ToFolderName(hometitle) & "/" '文件夹路径
                     If creatalbumfile = "true" Then '建相册名文件夹
-                        xhok = xhok & pic_dir
+                        folder = folder & pic_dir
                     End If
                 Else
                     If creatalbumfile = "true" Then '建相册名文件夹
-                        xhok = xhok & pic_dir
+                        folder = folder & pic_dir
                     End If
                 End If
-                If IO.Directory.Exists(xhok) = False Then
-                    IO.Directory.CreateDirectory(xhok)
+                If IO.Directory.Exists(folder) = False Then
+                    IO.Directory.CreateDirectory(folder)
                 End If
-                Dim Partalbumurl As String = caiji.GetOtherPage(gotitle(j), homeurl)
+                Dim Partalbumurl As String = caiji.GetOtherPage(linkarr(j), homeurl)
                 Dim allimgurl As String = caiji.GetAllImg(Partalbumurl, homeurl)
                 ' Only image URLs on photo.yupoo.com ending in gif, jpg, png or bmp are
                 ' downloaded. Anything else in the album HTML is skipped.
@@ -716,19 +715,19 @@ Public Class FormDYP
                         sortup = sortarr.GetUpperBound(0)
                     End If
                 End If
-                ' With renaming on, xhimg collects the name prefixes and xhmoney the matching
+                ' With renaming on, prefixlist collects the name prefixes and titlelist the matching
                 ' titles, both comma-joined, for the album text file.
                 If opensnimgname = "true" Then
                     suffix = caiji.creatnewname(2, "")
-                    xhimg = suffix & "_"
-                    xhmoney = pic_title
+                    prefixlist = suffix & "_"
+                    titlelist = pic_title
                 End If
 
 
                 For Each ket As Match In matchcontent
                     '下图
                     imgnum = imgnum + 1
-                    Label6.Text = CStr(xh + 1) & "[" & gonumber(j) & "]-下载:" & ket.Value
+                    Label6.Text = CStr(downcount + 1) & "[" & namearr(j) & "]-下载:" & ket.Value
                     If cmd_num = True Then
                         ' imgnum restarts at 0 whenever a group closes, so names count 1 to N
                         ' inside each group. Example with N = 4 and 10 images: prefix A gets 1-4,
@@ -737,8 +736,8 @@ Public Class FormDYP
                         If imgnum Mod imgnums = 0 Then
                             imgsum = caiji.creatnewname(4, suffix & "@" & CStr(imgnum))
                             suffix = caiji.creatnewname(2, "")
-                            xhimg = xhimg & "," & suffix & "_"
-                            xhmoney = xhmoney & "," & pic_title
+                            prefixlist = prefixlist & "," & suffix & "_"
+                            titlelist = titlelist & "," & pic_title
                             imgnum = 0
                             getok = getok + 1
                         Else
@@ -755,8 +754,8 @@ Public Class FormDYP
                                 If imgnum Mod CInt(sortarr(getarrok)) = 0 Then
                                     imgsum = caiji.creatnewname(4, suffix & "@" & CStr(imgnum))
                                     suffix = caiji.creatnewname(2, "")
-                                    xhimg = xhimg & "," & suffix & "_"
-                                    xhmoney = xhmoney & "," & pic_title
+                                    prefixlist = prefixlist & "," & suffix & "_"
+                                    titlelist = titlelist & "," & pic_title
                                     imgnum = 0
                                     getarrok = getarrok + 1
                                 Else
@@ -774,53 +773,52 @@ Public Class FormDYP
 
                     ' The file name is the folder, then the generated name, then the extension
                     ' taken from the source URL.
-                    path = xhok & "/" & imgsum & "." & caiji.getfilename(ket.Value, 1)
-                    lockitem = cmd_item
+                    path = folder & "/" & imgsum & "." & caiji.getfilename(ket.Value, 1)
 
-                    Select Case lockitem
+                    Select Case cmd_item
                         Case "cmd_putong"
                             DownloadFile(ket.Value, path, ProgressBar1)
                         Case "cmd_wartermark"
                             img_cut = GetFileToMark(ket.Value, img, cutbool, CInt(TYwidth), imgmarkboo, textmarkbool, markcolor, textstyle)
-                            img_cut.Save(path, jqj, ep)
+                            img_cut.Save(path, jpegcodec, ep)
                             ProgressBar1.Value += 1
                         Case "cmd_bordermark"
                             ' Each image gets its own clone of the frame template, so the template
-                            ' held in sum stays the same from one image to the next.
-                            Dim img_cut2 As Image = CType(sum.Clone, Image)
+                            ' held in frameimg stays the same from one image to the next.
+                            Dim img_cut2 As Image = CType(frameimg.Clone, Image)
                             ' The running 1-based number of this image within the album is passed
                             ' as the text argument. The progress bar is reset at the start of each
                             ' album, so Value + 1 is that number.
                             img_cut = GetBorderMark(ket.Value, img_cut2, img, boolcutbmp, bg_width, bg_height, bg_boolm, bg_boolt, ProgressBar1.Value + 1, markcolor, textstyle)
-                            img_cut.Save(path, jqj, ep)
+                            img_cut.Save(path, jpegcodec, ep)
                             ProgressBar1.Value += 1
                         Case Else
                             DownloadFile(ket.Value, path, ProgressBar1)
                     End Select
-                    xh = xh + 1
+                    downcount = downcount + 1
                 Next
-                ' xhquxtitle holds the image counts for the text file: one per group when
+                ' countlist holds the image counts for the text file: one per group when
                 ' splitting, or one per album otherwise.
                 If opensnimgname = "true" Then
                     If cmd_num = True Then
-                        xhquxtitle = caiji.getonenumre(getok, imgnums, lg)
+                        countlist = caiji.getonenumre(getok, imgnums, lg)
                         ' A new prefix entry is added whenever a group closes. When lg divides
                         ' evenly by imgnums, the last image closes a group and leaves a trailing
                         ' entry with no images, which is cut here. Example: 8 images in groups of
                         ' 4 add two entries after the first one, and the last of them is removed.
                         If lg Mod imgnums = 0 Then
-                            xhimg = caiji.CutLastArr(xhimg)
-                            xhmoney = caiji.CutLastArr(xhmoney)
+                            prefixlist = caiji.CutLastArr(prefixlist)
+                            titlelist = caiji.CutLastArr(titlelist)
                         End If
                     Else
                         ' With a comma list the last image always closes the last group, so the
                         ' trailing prefix and title entries are always cut.
                         If cmd_text = True Then
-                            xhquxtitle = intext
-                            xhimg = caiji.CutLastArr(xhimg)
-                            xhmoney = caiji.CutLastArr(xhmoney)
+                            countlist = intext
+                            prefixlist = caiji.CutLastArr(prefixlist)
+                            titlelist = caiji.CutLastArr(titlelist)
                         Else
-                            xhquxtitle = imgnum.ToString
+                            countlist = imgnum.ToString
                         End If
                     End If
                 End If
@@ -831,8 +829,8 @@ Public Class FormDYP
                     ' without an album folder. It is named after the album and holds three lines:
                     ' titles, name prefixes and image counts.
                     If creatfile = "true" And creatalbumfile = "false" Then
-                        Dim savetxtpath As Object = xhok & pic_dir & ".txt"
-                        caiji.savepath(savetxtpath, xhmoney & vbCrLf & xhimg & vbCrLf & xhquxtitle)
+                        Dim savetxtpath As Object = folder & pic_dir & ".txt"
+                        caiji.savepath(savetxtpath, titlelist & vbCrLf & prefixlist & vbCrLf & countlist)
                     End If
                 End If
             Next
@@ -841,12 +839,12 @@ Public Class FormDYP
             For j As Integer = 0 To numcheckbox - 1
                 lsarr(j).Checked = False
             Next
-            Label6.Text = "[" & hometitle & "]，下载完成 总下:" & CStr(xh) & "张"
+            Label6.Text = "[" & hometitle & "]，下载完成 总下:" & CStr(downcount) & "张"
             If openondown = "true" Then
                 Process.Start(downpath)
             End If
-            If Not arrbool = "" Then
-                Dim arroklist() As String = arrbool.Split(",")
+            If Not newdownids = "" Then
+                Dim arroklist() As String = newdownids.Split(",")
                 For j As Integer = 0 To arroklist.GetUpperBound(0)
                     lspicbox(CInt(arroklist(j))).BackColor = Color.Transparent
                     ' The marker icon is parented to the thumbnail, so its location is relative to
