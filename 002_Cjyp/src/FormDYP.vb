@@ -149,33 +149,33 @@ Public Class FormDYP
                 Dim i, j As Integer
                 i = 0
                 j = 0
-                Dim objQualityat1 As New LinkLabel
-                objQualityat1.Text = "全部"
+                Dim allLink As New LinkLabel
+                allLink.Text = "全部"
                 ' Tag 0 is the value catclick treats as "all suppliers". This label itself is
                 ' wired to catclickall.
-                objQualityat1.Tag = 0
-                objQualityat1.TextAlign = ContentAlignment.MiddleCenter
-                objQualityat1.Location = New Point(55 * i + 5, 66)
-                objQualityat1.Size = New Size(29, 12)
-                objQualityat1.LinkColor = Color.Green
-                objQualityat1.Visible = True
-                Me.Controls.Add(objQualityat1)
-                AddHandler objQualityat1.Click, AddressOf catclickall
+                allLink.Tag = 0
+                allLink.TextAlign = ContentAlignment.MiddleCenter
+                allLink.Location = New Point(55 * i + 5, 66)
+                allLink.Size = New Size(29, 12)
+                allLink.LinkColor = Color.Green
+                allLink.Visible = True
+                Me.Controls.Add(allLink)
+                AddHandler allLink.Click, AddressOf catclickall
                 i += 1
                 Dim currno As Integer '行地址
                 For currno = 0 To dataset1.Tables("class").Rows.Count - 1
-                    Dim objQualityat As New LinkLabel
-                    objQualityat.Text = dataset1.Tables("class").Rows(currno).Item(1)
-                    objQualityat.Tag = dataset1.Tables("class").Rows(currno).Item(0)
-                    objQualityat.TextAlign = ContentAlignment.MiddleCenter
+                    Dim catLink As New LinkLabel
+                    catLink.Text = dataset1.Tables("class").Rows(currno).Item(1)
+                    catLink.Tag = dataset1.Tables("class").Rows(currno).Item(0)
+                    catLink.TextAlign = ContentAlignment.MiddleCenter
                     ' Category labels are 53 wide on a 55 step, shifted 26 to the left. The first
                     ' one (i = 1) sits at x 34 and the next at 89.
-                    objQualityat.Location = New Point(55 * i + 5 - 26, 66)
-                    objQualityat.Size = New Size(53, 12)
-                    objQualityat.LinkColor = Color.Green
-                    objQualityat.Visible = True
-                    Me.Controls.Add(objQualityat)
-                    AddHandler objQualityat.Click, AddressOf catclick
+                    catLink.Location = New Point(55 * i + 5 - 26, 66)
+                    catLink.Size = New Size(53, 12)
+                    catLink.LinkColor = Color.Green
+                    catLink.Visible = True
+                    Me.Controls.Add(catLink)
+                    AddHandler catLink.Click, AddressOf catclick
                     i += 1
                 Next
             Catch ex As Exception
@@ -220,18 +220,16 @@ Public Class FormDYP
 #End Region
     Private Sub catclick(ByVal sender As Object, ByVal e As System.EventArgs) '分类点击事件
         Call init()
-        Dim labesend As LinkLabel
-        labesend = CType(sender, LinkLabel)
-        Dim mydishtml As String
-        mydishtml = labesend.Tag.ToString
+        Dim link As LinkLabel
+        link = CType(sender, LinkLabel)
+        Dim catid As String
+        catid = link.Tag.ToString
         Dim i, j, k As Integer
         i = 0
         j = 0
         k = 0
-        Dim arrbool As Boolean
-        arrbool = False
         '==============
-        If mydishtml = "0" Then
+        If catid = "0" Then
             For x As Integer = 0 To dataset1.Tables("link").Rows.Count - 1
                 ' Seven suppliers per row in 93-pixel columns, with the add icon at x + 5 and the
                 ' name at x + 18. j counts rows from 1, so a row's y is (j - 1) * 18 + 5; item 7
@@ -278,7 +276,7 @@ Public Class FormDYP
             End If
         Else
             For x As Integer = 0 To dataset1.Tables("link").Rows.Count - 1
-                If caiji.checkin(dataset1.Tables("link").Rows(x).Item(6).ToString, mydishtml) Then
+                If caiji.checkin(dataset1.Tables("link").Rows(x).Item(6).ToString, catid) Then
                     If i Mod 7 = 0 Then
                         j = j + 1
                         k = 0
@@ -315,7 +313,7 @@ Public Class FormDYP
                 End If
             Next
             If i = 0 Then
-                MsgBox("对不起还没有添加链接" & mydishtml)
+                MsgBox("对不起还没有添加链接" & catid)
             End If
         End If
         '==============
@@ -327,16 +325,10 @@ Public Class FormDYP
         ' never clears it, so later clicks just show it again.
         If showallshop = False Then
             Panel4all.Show()
-            Dim labesend As LinkLabel
-            labesend = CType(sender, LinkLabel)
-            Dim mydishtml As String
-            mydishtml = labesend.Tag.ToString
             Dim i, j, k As Integer
             i = 0
             j = 0
             k = 0
-            Dim arrbool As Boolean
-            arrbool = False
             '==============
             For x As Integer = 0 To dataset1.Tables("link").Rows.Count - 1
                 If i Mod 7 = 0 Then
@@ -381,8 +373,8 @@ Public Class FormDYP
         End If
         Panel4all.Focus()
     End Sub
-    Private Sub WhoShowHover(ByVal tucher As Object, ByVal e As System.EventArgs)
-        Dim pic As PictureBox = CType(tucher, PictureBox)
+    Private Sub WhoShowHover(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim pic As PictureBox = CType(sender, PictureBox)
         Dim picarr() As String = pic.Tag.ToString.Split("|")
         ' Cleared first so that repeated hovers do not stack labels.
         Panel3showdetail.Controls.Clear()
@@ -420,13 +412,13 @@ Public Class FormDYP
         AddHandler i3.Click, AddressOf copyqqclick
 
     End Sub
-    Private Sub WhoShowLeave(ByVal tucher As Object, ByVal e As System.EventArgs)
+    Private Sub WhoShowLeave(ByVal sender As Object, ByVal e As System.EventArgs)
         Panel3showdetail.Controls.Clear()
         Panel3showdetail.Hide()
     End Sub
-    Private Sub whoclick(ByVal tucher As Object, ByVal e As System.EventArgs) '商家名称 
+    Private Sub whoclick(ByVal sender As Object, ByVal e As System.EventArgs) '商家名称 
         Dim lb As LinkLabel
-        lb = CType(tucher, LinkLabel)
+        lb = CType(sender, LinkLabel)
         TextBox1.Text = lb.Tag.ToString
         ' TextBox1 and sqlhometitle must be set before GetAlbumquick runs. With geturlstate False
         ' it uses the supplier name as the folder title instead of parsing the page title.
@@ -435,9 +427,9 @@ Public Class FormDYP
         Call GetAlbumquick()
         Panel1.Focus()
     End Sub
-    Private Sub addclick(ByVal tucher As Object, ByVal e As System.EventArgs) '添加
+    Private Sub addclick(ByVal sender As Object, ByVal e As System.EventArgs) '添加
         Dim pic As PictureBox
-        pic = CType(tucher, PictureBox)
+        pic = CType(sender, PictureBox)
         addtoaccess(pic.Tag.ToString)
     End Sub
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
@@ -980,13 +972,13 @@ Public Class FormDYP
         WebBrowser2.GoHome()
         Panel2.Hide()
     End Sub
-    Private Sub ToolStripButton1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdIEbackEnable.Click
+    Private Sub CmdIEbackEnable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdIEbackEnable.Click
         WebBrowser2.GoBack()
     End Sub
-    Private Sub ToolStripButton2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdIEForwardEnable.Click
+    Private Sub CmdIEForwardEnable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdIEForwardEnable.Click
         WebBrowser2.GoForward()
     End Sub
-    Private Sub ToolStripButton3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles updatabt.Click
+    Private Sub updatabt_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles updatabt.Click
         WebBrowser2.Refresh()
     End Sub
     ''' <summary>
@@ -1011,7 +1003,7 @@ Public Class FormDYP
         End If
     End Sub
 
-    Private Sub Label2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles savepath.Click
+    Private Sub savepath_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles savepath.Click
         If Not downpath = "" Then
             Process.Start(downpath)
         End If
@@ -1109,18 +1101,18 @@ Public Class FormDYP
         mycom.ExecuteNonQuery()
         connsql.Close()
     End Sub
-    Private Sub urlclick(ByVal tucher As Object, ByVal e As System.EventArgs) '商家链接
+    Private Sub urlclick(ByVal sender As Object, ByVal e As System.EventArgs) '商家链接
         Dim lb As LinkLabel
-        lb = CType(tucher, LinkLabel)
+        lb = CType(sender, LinkLabel)
         Try
             Process.Start("IEXPLORE.EXE", lb.Tag.ToString)
         Catch ex As Exception
             MsgBox("错误：找不到，默认的IE浏览器。")
         End Try
     End Sub
-    Private Sub copyqqclick(ByVal tucher As Object, ByVal e As System.EventArgs)
+    Private Sub copyqqclick(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim lb As Label
-        lb = CType(tucher, Label)
+        lb = CType(sender, Label)
         If Not lb.Tag.ToString = "" Then
             Clipboard.SetText(lb.Tag.ToString)
             MsgBox("点击复制成功")
@@ -1454,9 +1446,9 @@ Public Class FormDYP
         End If
     End Sub
     Dim lspicbox() As System.Windows.Forms.PictureBox
-    Private Sub imgclick(ByVal tucher As Object, ByVal e As System.EventArgs)
+    Private Sub imgclick(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim pic As PictureBox
-        pic = CType(tucher, PictureBox)
+        pic = CType(sender, PictureBox)
         ' When viewinie is "true" the album opens in external IE; otherwise it opens in the
         ' embedded Panel2 browser.
         If viewinie = "true" Then
@@ -1470,17 +1462,17 @@ Public Class FormDYP
             WebBrowser2.Navigate(pic.Tag)
         End If
     End Sub
-    Private Sub imgMouseHover(ByVal tucher As Object, ByVal e As System.EventArgs)
+    Private Sub imgMouseHover(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim pic As PictureBox
-        pic = CType(tucher, PictureBox)
-        tucher.BorderStyle = Windows.Forms.BorderStyle.FixedSingle
-        tucher.Cursor = Cursors.Hand
+        pic = CType(sender, PictureBox)
+        pic.BorderStyle = Windows.Forms.BorderStyle.FixedSingle
+        pic.Cursor = Cursors.Hand
     End Sub
-    Private Sub imgMouseLeave(ByVal tucher As Object, ByVal e As System.EventArgs)
+    Private Sub imgMouseLeave(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim pic As PictureBox
-        pic = CType(tucher, PictureBox)
-        tucher.BorderStyle = Windows.Forms.BorderStyle.None
-        tucher.Cursor = Cursors.Default
+        pic = CType(sender, PictureBox)
+        pic.BorderStyle = Windows.Forms.BorderStyle.None
+        pic.Cursor = Cursors.Default
     End Sub
 #End Region
     Private Sub Label1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Label1.Click
@@ -1512,8 +1504,8 @@ Public Class FormDYP
         Call showaccess()
 
     End Sub
-    Private Sub subclick(ByVal tucher As Object, ByVal e As System.EventArgs)
-        Dim pic As PictureBox = CType(tucher, PictureBox)
+    Private Sub subclick(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim pic As PictureBox = CType(sender, PictureBox)
         Dim picarr() As String = pic.Tag.ToString.Split("|")
         ' Part 3 is the merchantid that showaccess appends to the tag.
         subtoaccess(picarr(3))
