@@ -1,6 +1,6 @@
 Public Class FormTypeset
     Private DefaultBg As String = "data/background.jpg"
-    Private DefauleLogo As String = "data/shuiyin.png"
+    Private DefaultLogo As String = "data/shuiyin.png"
     Private DefaultProPic As String = "data/default.jpg"
 
     Private Sub FormTypeset_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -43,7 +43,7 @@ Public Class FormTypeset
         If oldPic IsNot Nothing Then oldPic.Dispose()
         PictureBox2.Location = New Drawing.Point(FormDYP.py_x, FormDYP.py_y)
 
-        If String.IsNullOrEmpty(Trim(FormDYP.ImgPath)) Then FormDYP.ImgPath = DefauleLogo
+        If String.IsNullOrEmpty(Trim(FormDYP.ImgPath)) Then FormDYP.ImgPath = DefaultLogo
         lslogo = FormDYP.ImgPath
         Dim img As Image
         img = Image.FromFile(FormDYP.ImgPath)
