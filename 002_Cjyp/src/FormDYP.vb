@@ -33,7 +33,7 @@ Public Class FormDYP
     ''' Becomes True once searchlink has been filled, so GetQuickProduct fills it only on its first
     ''' call.
     ''' </summary>
-    Dim adapter3bool As Boolean = False
+    Dim searchlinkloaded As Boolean = False
     Public ad, opensnimgname, viewinie As String
     Public creatfile, creatalbumfile, openondown, openquicksearch As String
     Public WaterMarkOpen, Transparentvalue, TextMark, TextFont, TextColor, TextStr As String
@@ -992,12 +992,12 @@ Public Class FormDYP
     End Sub
     Private Sub webBrowser2_Navigated(ByVal sender As Object, ByVal e As System.Windows.Forms.WebBrowserNavigatedEventArgs) Handles WebBrowser2.Navigated
         Dim newurl As String = Nothing
-        Dim simiurl As String = WebBrowser2.Url.ToString
+        Dim url As String = WebBrowser2.Url.ToString
         ' Navigate here raises Navigated again for newurl, so the chain ends only when
         ' IsNeedChangeAblumUrl is false for the rewritten address.
-        If caiji.ChkAblumUrl(simiurl) Then '获取相册
-            If caiji.IsNeedChangeAblumUrl(simiurl) Then '判断是否要转化地址
-                newurl = caiji.ChangeAblumUrl(simiurl)
+        If caiji.ChkAblumUrl(url) Then '获取相册
+            If caiji.IsNeedChangeAblumUrl(url) Then '判断是否要转化地址
+                newurl = caiji.ChangeAblumUrl(url)
                 WebBrowser2.Navigate(newurl)
             End If
         End If
@@ -1022,8 +1022,8 @@ Public Class FormDYP
         For x As Integer = 0 To dataset1.Tables("link").Rows.Count - 1
             ' InStr with an empty search text returns 1, so an empty box lists every supplier.
             If InStr(dataset1.Tables("link").Rows(x).Item(1), shopname) > 0 Then
-                Dim hotecname, shopqq, urlhome As String
-                hotecname = dataset1.Tables("link").Rows(x).Item(1)
+                Dim sitename, shopqq, urlhome As String
+                sitename = dataset1.Tables("link").Rows(x).Item(1)
                 ' A DBNull host or QQ becomes an empty string, so the tag always has three "|"
                 ' parts for WhoShowHover and addtoaccess.
                 If IsDBNull(dataset1.Tables("link").Rows(x).Item(2)) Then
@@ -1039,7 +1039,7 @@ Public Class FormDYP
 
                 Dim qq As New PictureBox
                 qq.ImageLocation = "data/add.png"
-                qq.Tag = hotecname & "|" & urlhome & "|" & shopqq
+                qq.Tag = sitename & "|" & urlhome & "|" & shopqq
                 qq.Location = New Point(5, j * 18 + 5)
                 qq.Size = New System.Drawing.Size(12, 12)
                 qq.Visible = True
@@ -1047,7 +1047,7 @@ Public Class FormDYP
                 AddHandler qq.Click, AddressOf addclick
 
                 Dim i1 As New LinkLabel
-                i1.Text = hotecname
+                i1.Text = sitename
                 i1.Tag = urlhome
                 i1.TextAlign = ContentAlignment.MiddleLeft
                 i1.Location = New Point(18, j * 18 + 5)
@@ -1082,12 +1082,12 @@ Public Class FormDYP
         If j = 0 Then
             MsgBox("对不起，没有您要找的店家")
         End If
-        Dim insattus As Integer
+        Dim yesorno As Integer
 
         If j = 0 Then
-            insattus = 0
+            yesorno = 0
         Else
-            insattus = 1
+            yesorno = 1
         End If
 
         connsql.Open()
@@ -1096,7 +1096,7 @@ Public Class FormDYP
         Dim Sqlstr As String = "insert into search (searchname,yesorno,addtime) values(?,?,?)"
         Dim mycom As New OleDb.OleDbCommand(Sqlstr, connsql)
         mycom.Parameters.AddWithValue("@searchname", shopname)
-        mycom.Parameters.AddWithValue("@yesorno", insattus)
+        mycom.Parameters.AddWithValue("@yesorno", yesorno)
         mycom.Parameters.AddWithValue("@addtime", CStr(Now()))
         mycom.ExecuteNonQuery()
         connsql.Close()
@@ -1213,8 +1213,8 @@ Public Class FormDYP
                         End If
                         scnum = scnum + 1
                     End While
-                    Dim aimtime As Long = DateDiff(DateInterval.Second, timenow, Now())
-                    MsgBox("查询完毕,时间：" & aimtime & "秒。扫描" & scnum & "家供应商,共有" & getshopnum & "家匹配记录。商品匹配：" & i & "件")
+                    Dim seconds As Long = DateDiff(DateInterval.Second, timenow, Now())
+                    MsgBox("查询完毕,时间：" & seconds & "秒。扫描" & scnum & "家供应商,共有" & getshopnum & "家匹配记录。商品匹配：" & i & "件")
                     Panel1.Focus()
                 Else
                     MsgBox("对不起，没有您要查询的内容")
@@ -1240,11 +1240,11 @@ Public Class FormDYP
         ' The search table is loaded into dataset1 once per run of the program. Later quick
         ' searches scan only the cached rows, so supplier changes made after the first search are
         ' not seen until the next start.
-        If adapter3bool = False Then
+        If searchlinkloaded = False Then
             connsql.Open()
             adapter3.Fill(dataset1, "searchlink")
             connsql.Close()
-            adapter3bool = True
+            searchlinkloaded = True
         End If
 
         j = 0
@@ -1337,8 +1337,8 @@ Public Class FormDYP
                 End Try
 
             Next
-            Dim aimtime As Long = DateDiff(DateInterval.Second, timenow, Now())
-            MsgBox("查询完毕,时间：" & aimtime & "秒。扫描" & scnum & "家供应商,共有" & k & "家匹配记录。商品匹配：" & i & "件")
+            Dim seconds As Long = DateDiff(DateInterval.Second, timenow, Now())
+            MsgBox("查询完毕,时间：" & seconds & "秒。扫描" & scnum & "家供应商,共有" & k & "家匹配记录。商品匹配：" & i & "件")
             Panel1.Focus()
         Else
             MsgBox("请输入查询关键字")
